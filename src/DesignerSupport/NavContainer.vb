@@ -17,6 +17,10 @@ Namespace DesignerSupport
         Protected _orientation As ToolbarLayout
         Protected _alignment As ToolbarMode
         Private LabelSize As Drawing.Size
+        ''' <summary>
+        ''' When set, draws what stands behind each item in place of its BackColor fill.
+        ''' </summary>
+        Friend DrawFace As Action(Of Graphics, Rectangle, ToolbarItem)
 
         Public MustOverride Function Arrange(ByVal g As Graphics, ByVal rec As Rectangle, ByVal zoom As Integer) As Rectangle
 
@@ -79,7 +83,9 @@ Namespace DesignerSupport
         End Function
 
         Protected Sub DrawItem(ByVal g As Graphics, ByVal rec As Rectangle, ByVal Script As ToolbarItem, ByVal draw As Boolean)
-            If Script.BackColor <> Color.Transparent Then
+            If DrawFace IsNot Nothing Then
+                DrawFace(g, rec, Script)
+            ElseIf Script.BackColor <> Color.Transparent Then
                 Dim rect As Rectangle = rec
                 Using brush As New SolidBrush(Script.BackColor)
                     g.FillRectangle(brush, rect)
@@ -101,7 +107,8 @@ Namespace DesignerSupport
             ElseIf Not Script.LabelImageDisabled Is Nothing Then
                 DrawItemImage(g, Script, Script.LabelImageDisabled, rec)
             End If
-            DrawItemText(g, Script, rec)
+            ' An image item's Text names it and is not drawn.
+            If Script.MemberType <> ItemStyle.Image Then DrawItemText(g, Script, rec)
         End Sub
 
         ''' <summary>

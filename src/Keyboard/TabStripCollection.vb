@@ -158,11 +158,15 @@ Namespace Keyboard
 			RegisterPageEvents(page)
 			' Pages added before _owner is assigned are not skinned.
 			If _owner IsNot Nothing Then
-				page.Skin(_owner)
+				page.Skin = _owner
 			End If
 
 			MyBase.List.Add(page)
 		End Sub
+
+		Public Function GetPage(ByVal index As Integer) As KeyPad
+			Return Me(index)
+		End Function
 
 		Public Function IndexOfPage(ByVal page As KeyPad) As Integer
 			Return List.IndexOf(page)
@@ -172,7 +176,7 @@ Namespace Keyboard
 		Public Sub InsertPage(ByVal index As Integer, ByVal page As KeyPad)
 			RegisterPageEvents(page)
 			If _owner IsNot Nothing Then
-				page.Skin(_owner)
+				page.Skin = _owner
 			End If
 
 			MyBase.List.Insert(index, page)

@@ -35,7 +35,7 @@ Public Class KeyEntryForm
         InitializeComponent()
         ' Index 1 is the second pad added in InitializeComponent, whose keys are twice the size of
         ' the first.
-        If App.Shell.ApplicationHost.GetForms().MainForm.NumLevels > 1 Then
+        If My.Forms.MainForm._scaleLevel > 1 Then
             Me.CustomKeyboard1.SelectedLayoutIndex = 1
         End If
     End Sub

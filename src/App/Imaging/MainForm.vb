@@ -255,7 +255,7 @@ Public Class MainForm
         Me.ToolbarControlPrincipal.ButtonCol.Item(2).m_Img_Up = mybutondeclanchementCouleur.m_Img_Up
         Me.DessinPrincipal.SetPenColor(CType(mybutondeclanchementCouleur.Valeur_logique, System.Drawing.Color))
         REM       Intialisation Barre Outil Principal
-        If TranslationTable.GetTranslations()(ProcessMemoryHelper.ReadEncodedString(5158)) = ProcessMemoryHelper.ReadEncodedString(5188) Then
+        If TranslationTable.Translations(ProcessMemoryHelper.ReadEncodedString(5158)) = ProcessMemoryHelper.ReadEncodedString(5188) Then
             ' When the stored setting matches, all five bars are switched out of graphic drawing.
             Me.ToolbarControlPrincipal.SetGraphique(False)
             Me.ToolbarControlOutil.SetGraphique(False)
@@ -271,14 +271,14 @@ Public Class MainForm
     Private Sub Charger_Dic_Images()
         Me.DessinPrincipal.OpenImage(Me.NomFichierImage)
         Dim fichiers As String()
-        Dim repertoire As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase) & "\"
+        Dim repertoire As String = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location) & Path.DirectorySeparatorChar
 
         If Me._scaleFactor >= 2 Or Me._scaleLevel >= 2 Then
             repertoire = repertoire & "Data"
         Else
-            repertoire = repertoire & "Data\75"
+            repertoire = repertoire & "Data" & Path.DirectorySeparatorChar & "75"
         End If
-        Dim repertoire2 As String = repertoire & "\bmp\"
+        Dim repertoire2 As String = repertoire & Path.DirectorySeparatorChar & "bmp" & Path.DirectorySeparatorChar
 
         ' Throws if the folder is absent. This method has no handler of its own.
         fichiers = Directory.GetFiles(repertoire2)
@@ -291,9 +291,9 @@ Public Class MainForm
             maFormeDessin.ForeColor = System.Drawing.Color.Gray
             maFormeDessin.BackgroundColor = System.Drawing.Color.White
             maFormeDessin.MemberType = ItemStyle.Image
-            ' The stored path uses the parent data folder, not the bmp folder. Change_Dessin
-            ' passes it to LoadImageScaled.
-            maFormeDessin.Text = repertoire & System.IO.Path.GetFileName(fichier)
+            ' The stored path names the full-size picture of the same name in the parent data
+            ' folder, not the bmp folder. Change_Dessin passes it to LoadImageScaled.
+            maFormeDessin.Text = repertoire & Path.DirectorySeparatorChar & System.IO.Path.GetFileName(fichier)
             Me.ToolbarControlDessin.ButtonCol.Add(maFormeDessin)
         Next
 
@@ -306,13 +306,33 @@ Public Class MainForm
         AllKeys(True)
     End Sub
 
+    ''' <summary>
+    ''' Reads ini.xml, takes the scale from the screen, opens page 1 and fills the bars.
+    ''' </summary>
     Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        TranslationTable.LoadTranslations()
+        If Not TranslationTable.Translations("Lancement") = "Manuel" Then
+            EnterFullScreen(Me)
+        End If
+        Using g As Graphics = Me.CreateGraphics
+            Me._scaleFactor = g.DpiX / 96.0F
+        End Using
+        Dim ecran As Rectangle = Screen.PrimaryScreen.Bounds
+        Me._scaleLevel = If(ecran.Width >= 1280 AndAlso ecran.Height >= 960, 2, 1)
+        Me.m_sRepertoirePhoto = Path.Combine(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location), "Pages") & Path.DirectorySeparatorChar
+        Directory.CreateDirectory(Me.m_sRepertoirePhoto)
+        Me.m_nMaxPhoto = 10
+        Me.m_sCurrentNumeroPhoto = 1
+        ' A bar slides in from its own height in about four ticks.
+        Me.saucehauteur = Math.Max(1, ecran.Height \ 4)
+        Me.Charger_Dessin_Tools()
+        Me.Charger_Dic_Images()
     End Sub
 
     Private Sub Form1_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.LostFocus
         ' Unless the launch setting is "Manuel", full screen is taken again whenever focus is
         ' lost.
-        If Not TranslationTable.GetTranslations()("Lancement") = "Manuel" Then
+        If Not TranslationTable.Translations("Lancement") = "Manuel" Then
             EnterFullScreen(Me)
         End If
 
@@ -336,7 +356,7 @@ Public Class MainForm
             TranslationTable.SaveTranslations()
             Me.DessinPrincipal.SaveImage(Me.NomFichierImage)
 
-            If Not TranslationTable.GetTranslations()("Lancement") = "Manuel" Then
+            If Not TranslationTable.Translations("Lancement") = "Manuel" Then
                 ExitFullScreen(Me)
             End If
 
@@ -600,6 +620,15 @@ Public Class MainForm
     End Sub
 
 #Region "Animation"
+    ''' <summary>
+    ''' Shows a character in the middle of the canvas, in the canvas font, and fades it out as
+    ''' debutAnimation fades the page number.
+    ''' </summary>
+    Private Sub AnimationPerso()
+        Me.debutAnimation()
+        Me.DessinPrincipal.Text = "J"
+    End Sub
+
     ''' <summary>
     ''' Fades the page number. It starts black and each tick adds 25 to the grey level. Grey 25 to
     ''' 225 are shown, and on the tenth tick (250) the number is cleared, so the value never passes

@@ -9,7 +9,7 @@ Namespace App.Imaging
     ''' Drawing control whose pictures are kept in a linked list of bitmaps. HistoriqueCourant is
     ''' the one shown. Nodes before it can be undone and nodes after it can be redone.
     ''' </summary>
-    Public Class UndoableImageBox
+    Partial Public Class UndoableImageBox
         Public Event HistoryChanged As HistoryChangedHandler
         Public Property Tool() As DrawingTool
         Public Property PenWidth() As Integer
@@ -22,6 +22,39 @@ Namespace App.Imaging
         Private Fond As Color
         Private Largeur As Integer
         Private MaxHistorique As Integer
+
+        Public Enum DrawingTool
+            Pen = 0
+            Eraser
+            Line
+            Rectangle
+            Circle
+            Fill
+        End Enum
+
+        Public Sub New()
+            HistoriqueList = New LinkedList(Of Bitmap)
+            Fond = BackColor
+            MaxHistorique = 10
+            InitializeComponent()
+        End Sub
+
+        Public Sub SetTool(ByVal value As DrawingTool)
+            Tool = value
+        End Sub
+
+        Public Sub SetPenWidth(ByVal value As Integer)
+            PenWidth = value
+        End Sub
+
+        Public Sub SetPenColor(ByVal value As Color)
+            PenColor = value
+        End Sub
+
+        Protected Overrides Sub OnBackColorChanged(e As EventArgs)
+            Fond = BackColor
+            MyBase.OnBackColorChanged(e)
+        End Sub
 
         Public ReadOnly Property CurrentBitmap() As Bitmap
             Get
@@ -41,13 +74,13 @@ Namespace App.Imaging
 
 
         Private Sub SetPixel(ByRef data As [Byte](), x As Integer, y As Integer, stride As Integer, ByRef value As Color)
-            Dim pixIndex As Integer = y * 3 + x * stride
+            Dim pixIndex As Integer = x * 3 + y * stride
             data(pixIndex) = value.B
             data(pixIndex + 1) = value.G
             data(pixIndex + 2) = value.R
         End Sub
         Private Function GetPixel(data As [Byte](), x As Integer, y As Integer, stride As Integer) As Color
-            Dim pixIndex As Integer = y * 3 + x * stride
+            Dim pixIndex As Integer = x * 3 + y * stride
             Return Color.FromArgb(data(pixIndex + 2), data(pixIndex + 1), data(pixIndex))
         End Function
 
@@ -203,6 +236,108 @@ Namespace App.Imaging
         End Sub
 
         ''' <summary>
+        ''' Each press saves a history step first, so one Undo takes back one stroke.
+        ''' </summary>
+        Protected Overrides Sub OnMouseDown(e As MouseEventArgs)
+            SaveHistorique()
+            p1 = e.Location
+            SelectionRect = New Rectangle(e.X, e.Y, 0, 0)
+            If Tool = DrawingTool.Fill Then
+                FloodFill(e.X, e.Y)
+            ElseIf Tool = DrawingTool.Pen OrElse Tool = DrawingTool.Eraser Then
+                DrawStroke(e.Location)
+            End If
+            Invalidate()
+            MyBase.OnMouseDown(e)
+        End Sub
+
+        Protected Overrides Sub OnMouseMove(e As MouseEventArgs)
+            If e.Button = MouseButtons.Left Then
+                If Tool = DrawingTool.Pen OrElse Tool = DrawingTool.Eraser Then
+                    DrawStroke(e.Location)
+                Else
+                    SelectionRect = New Rectangle(p1.X, p1.Y, e.X - p1.X, e.Y - p1.Y)
+                End If
+                Invalidate()
+            End If
+            MyBase.OnMouseMove(e)
+        End Sub
+
+        ''' <summary>
+        ''' Line, Rectangle and Circle are drawn into the picture on release.
+        ''' </summary>
+        Protected Overrides Sub OnMouseUp(e As MouseEventArgs)
+            If Tool = DrawingTool.Line OrElse Tool = DrawingTool.Rectangle OrElse Tool = DrawingTool.Circle Then
+                SelectionRect = New Rectangle(p1.X, p1.Y, e.X - p1.X, e.Y - p1.Y)
+                Using g As Graphics = Graphics.FromImage(HistoriqueCourant.Value)
+                    DrawShape(g)
+                End Using
+            End If
+            SelectionRect = Rectangle.Empty
+            Invalidate()
+            MyBase.OnMouseUp(e)
+        End Sub
+
+        ''' <summary>
+        ''' Pen draws in PenColor, Eraser in the background, from the last point to this one.
+        ''' </summary>
+        Private Sub DrawStroke(p2 As Point)
+            Using g As Graphics = Graphics.FromImage(HistoriqueCourant.Value), p As New Pen(If(Tool = DrawingTool.Eraser, Fond, PenColor), PenWidth)
+                DrawLine(g, p, p1.X, p1.Y, p2.X, p2.Y)
+            End Using
+            p1 = p2
+        End Sub
+
+        ''' <summary>
+        ''' SelectionRect runs from the press point, so its width and height may be negative.
+        ''' </summary>
+        Private Sub DrawShape(g As Graphics)
+            Dim r As New Rectangle(Math.Min(SelectionRect.Left, SelectionRect.Right), Math.Min(SelectionRect.Top, SelectionRect.Bottom), Math.Abs(SelectionRect.Width), Math.Abs(SelectionRect.Height))
+            Using p As New Pen(PenColor, PenWidth)
+                Select Case Tool
+                    Case DrawingTool.Line
+                        DrawLine(g, p, SelectionRect.Left, SelectionRect.Top, SelectionRect.Right, SelectionRect.Bottom)
+                    Case DrawingTool.Rectangle
+                        g.DrawRectangle(p, r)
+                    Case DrawingTool.Circle
+                        g.DrawEllipse(p, r)
+                End Select
+            End Using
+        End Sub
+
+        ''' <summary>
+        ''' Floods the area of the pressed pixel's colour with PenColor, on a 24-bit copy of the
+        ''' picture's bytes.
+        ''' </summary>
+        Private Sub FloodFill(x As Integer, y As Integer)
+            Dim bmp As Bitmap = HistoriqueCourant.Value
+            If x < 0 OrElse y < 0 OrElse x >= bmp.Width OrElse y >= bmp.Height Then Return
+            Dim rect As New Rectangle(0, 0, bmp.Width, bmp.Height)
+            Dim bits As System.Drawing.Imaging.BitmapData = bmp.LockBits(rect, System.Drawing.Imaging.ImageLockMode.ReadWrite, System.Drawing.Imaging.PixelFormat.Format24bppRgb)
+            Dim stride As Integer = bits.Stride
+            Dim data(stride * bmp.Height - 1) As Byte
+            Runtime.InteropServices.Marshal.Copy(bits.Scan0, data, 0, data.Length)
+            Dim target As Color = GetPixel(data, x, y, stride)
+            Dim fill As Color = PenColor
+            If Not IsColor(data, x * 3 + y * stride, fill) Then
+                Dim pending As New Stack(Of Point)
+                pending.Push(New Point(x, y))
+                While pending.Count > 0
+                    Dim pt As Point = pending.Pop()
+                    If pt.X < 0 OrElse pt.Y < 0 OrElse pt.X >= bmp.Width OrElse pt.Y >= bmp.Height Then Continue While
+                    If Not IsColor(data, pt.X * 3 + pt.Y * stride, target) Then Continue While
+                    SetPixel(data, pt.X, pt.Y, stride, fill)
+                    pending.Push(New Point(pt.X + 1, pt.Y))
+                    pending.Push(New Point(pt.X - 1, pt.Y))
+                    pending.Push(New Point(pt.X, pt.Y + 1))
+                    pending.Push(New Point(pt.X, pt.Y - 1))
+                End While
+            End If
+            Runtime.InteropServices.Marshal.Copy(data, 0, bits.Scan0, data.Length)
+            bmp.UnlockBits(bits)
+        End Sub
+
+        ''' <summary>
         ''' A resize clears the whole undo history. The picture is copied to the top-left of the new
         ''' bitmap and cropped if the control shrank.
         ''' </summary>
@@ -262,6 +397,8 @@ Namespace App.Imaging
                         e.Graphics.DrawImage(pic, 0, 0)
                     End Using
                 End If
+                ' A shape follows the mouse from the press point until it is released.
+                If SelectionRect <> Rectangle.Empty Then DrawShape(e.Graphics)
             Catch ex As Exception
                 If System.Diagnostics.Debugger.IsAttached Then System.Diagnostics.Debugger.Break()
                 MsgBox(ex.Message, MsgBoxStyle.Critical)
