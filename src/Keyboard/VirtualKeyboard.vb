@@ -560,6 +560,8 @@ Namespace Keyboard
                     End Select
                 End While
             Finally
+                ' The loaded page's size becomes the keyboard's.
+                UpdateLayoutSize()
                 ResumeLayout()
                 MyBase.Invalidate()
             End Try
