@@ -1,5 +1,5 @@
 Namespace DesignerSupport
-	Public Class TabPanel
+	Partial Public Class TabPanel
 
 		Private tabItem As ToolbarItem
 		Private caption As String

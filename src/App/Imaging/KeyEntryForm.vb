@@ -2,7 +2,7 @@ Option Compare Text
 Imports System.Reflection
 Imports App.Resources2
 Namespace App.Imaging
-Public Class KeyEntryForm
+Partial Public Class KeyEntryForm
 
     Public ReadOnly Property GetEnteredKey() As String
         Get

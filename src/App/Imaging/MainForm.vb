@@ -10,7 +10,7 @@ Namespace App.Imaging
 ''' Full-screen drawing form. Each page is a numbered file that is saved before another page is
 ''' opened and again when the form closes.
 ''' </summary>
-Public Class MainForm
+Partial Public Class MainForm
     ''' <summary>
     ''' These flag values are passed to SHFullScreen and combined with Or. Each hide flag has a
     ''' matching show flag that undoes it.
