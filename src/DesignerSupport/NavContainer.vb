@@ -18,7 +18,7 @@ Namespace DesignerSupport
         Protected _alignment As ToolbarMode
         Private LabelSize As Drawing.Size
         ''' <summary>
-        ''' When set, draws what stands behind each item in place of its BackColor fill.
+        ''' When set, draws what stands behind each item's image, over its BackColor fill.
         ''' </summary>
         Friend DrawFace As Action(Of Graphics, Rectangle, ToolbarItem)
 
@@ -83,14 +83,13 @@ Namespace DesignerSupport
         End Function
 
         Protected Sub DrawItem(ByVal g As Graphics, ByVal rec As Rectangle, ByVal Script As ToolbarItem, ByVal draw As Boolean)
-            If DrawFace IsNot Nothing Then
-                DrawFace(g, rec, Script)
-            ElseIf Script.BackColor <> Color.Transparent Then
+            If Script.BackColor <> Color.Transparent Then
                 Dim rect As Rectangle = rec
                 Using brush As New SolidBrush(Script.BackColor)
                     g.FillRectangle(brush, rect)
                 End Using
             End If
+            If DrawFace IsNot Nothing Then DrawFace(g, rec, Script)
             If Script.LabelImage Is Nothing AndAlso Script.ShowBorder Then
                 Dim r As Rectangle = rec
                 ' Shrinking by one pixel keeps the right and bottom strokes inside rec.

@@ -339,11 +339,6 @@ Namespace DesignerSupport
         ''' </summary>
         Private Sub DrawButtonFace(ByVal g As Graphics, ByVal rec As Rectangle, ByVal item As ToolbarItem)
             Dim selected As Boolean = _selectedIndex >= 0 AndAlso _selectedIndex < _items.Count AndAlso _items(_selectedIndex) Is item
-            If item.BackColor <> Color.Transparent Then
-                Using b As New SolidBrush(item.BackColor)
-                    g.FillRectangle(b, rec)
-                End Using
-            End If
             Dim face As Bitmap = If(selected, ButtonImageDown, ButtonImageUp)
             If _graphique AndAlso face IsNot Nothing Then
                 g.DrawImage(face, rec)
