@@ -62,7 +62,7 @@ Namespace Tests
             Dim ink As Color = Canvas(100, 40)
             Assert.False(Near(Color.White, ink))
 
-            _form.ToolbarControlPrincipal.SelectedIndex = 8
+            Ui.KeyDown(_form, Keys.Down)
             Assert.Equal(2, Page())
             Assert.True(File.Exists(PageFile(1)))
             Assert.True(Near(Color.White, Canvas(100, 40)))

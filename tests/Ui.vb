@@ -33,8 +33,17 @@ Namespace Tests
             Raise(c, "OnMouseClick", New MouseEventArgs(MouseButtons.Left, 1, x, y, 0))
         End Sub
 
-        Public Sub KeyDown(ByVal c As Control, ByVal key As Keys)
-            Raise(c, "OnKeyDown", New KeyEventArgs(key))
+        ''' <summary>
+        ''' Sends a WM_KEYDOWN to the form's focused control as Windows Forms does: its
+        ''' PreProcessControlMessage first (where focus moves take the arrow keys and Tab), then its
+        ''' WndProc when the key was not taken there.
+        ''' </summary>
+        Public Sub KeyDown(ByVal form As Form, ByVal key As Keys)
+            Dim target As Control = If(form.ActiveControl, form)
+            Dim m As Message = Message.Create(target.Handle, &H100, New IntPtr(key), IntPtr.Zero)
+            If target.PreProcessControlMessage(m) <> PreProcessControlState.MessageProcessed Then
+                GetType(Control).GetMethod("WndProc", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, New Object() {m})
+            End If
         End Sub
 
         ''' <summary>

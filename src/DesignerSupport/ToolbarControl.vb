@@ -268,6 +268,7 @@ Namespace DesignerSupport
 
         Public Sub New()
             SetStyle(ControlStyles.UserPaint Or ControlStyles.AllPaintingInWmPaint Or ControlStyles.OptimizedDoubleBuffer, True)
+            SetStyle(ControlStyles.Selectable, False)
         End Sub
 
         Public ReadOnly Property ButtonCol As ItemStore

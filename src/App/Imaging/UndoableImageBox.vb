@@ -37,6 +37,7 @@ Namespace App.Imaging
             Fond = BackColor
             MaxHistorique = 10
             InitializeComponent()
+            SetStyle(ControlStyles.Selectable, False)
         End Sub
 
         Public Sub SetTool(ByVal value As DrawingTool)
