@@ -231,10 +231,6 @@ Namespace DesignerSupport
             _list.Clear()
         End Sub
 
-        Public Function IndexOf(ByVal item As ToolbarItem) As Integer
-            Return _list.IndexOf(item)
-        End Function
-
         Public Sub InsertLabelImages(ByVal index As Integer, ByVal item As ToolbarItem)
             _list.Insert(index, item)
         End Sub
