@@ -84,9 +84,13 @@ Namespace Tests
             Assert.True(Near(Color.Red, At(box, 30, 10)))
             Assert.True(Near(Color.White, At(box, 30, 50)))
 
-            ' A new stroke drops the redo step.
+            ' A new stroke drops the redo step and frees its picture.
+            box.Redo()
+            Dim dropped As Bitmap = box.CurrentBitmap
+            box.Undo()
             Ui.Drag(box, 10, 90, 60, 90)
             Assert.Equal("True,False", flags.Last())
+            Assert.Throws(Of ArgumentException)(Function() dropped.Width)
 
             ' MaxHistorique is 10: after many strokes, ten undos reach the oldest kept picture.
             For i As Integer = 0 To 14
@@ -98,6 +102,16 @@ Namespace Tests
                 undos += 1
             End While
             Assert.Equal(10, undos)
+        End Sub
+
+        <Fact>
+        Public Sub AZeroHeightAsInAMinimizedWindowKeepsThePicture()
+            Dim box As UndoableImageBox = NewCanvas()
+            box.SetTool(Tool.Pen)
+            Ui.Drag(box, 10, 10, 60, 10)
+            box.Height = 0
+            box.Height = 200
+            Assert.True(Near(Color.Red, At(box, 30, 10)))
         End Sub
     End Class
 End Namespace

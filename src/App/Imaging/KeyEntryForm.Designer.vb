@@ -345,7 +345,7 @@ Partial Class KeyEntryForm
         Button17.SetAlignment(Keyboard.ButtonShape.Rounded)
         Button18.SetBackColor(System.Drawing.Color.Transparent)
         Button18.SetBorderStyle(System.Windows.Forms.BorderStyle.None)
-        Button18.SetBounds(New System.Drawing.Rectangle(0, 164, 129, 76))
+        Button18.SetBounds(New System.Drawing.Rectangle(0, 164, 120, 76))
         Button18.SetFont(New System.Drawing.Font(ProcessMemoryHelper.ReadEncodedString(1244), 16.0!, System.Drawing.FontStyle.Regular))
         Button18.SetForeColor(System.Drawing.Color.White)
         Button18.SetGradient(New Keyboard.KeyColorScheme(System.Drawing.Color.LightGray, System.Drawing.Color.DarkGray, Keyboard.GradientMode.Vertical))

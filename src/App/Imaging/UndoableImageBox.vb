@@ -184,9 +184,10 @@ Namespace App.Imaging
 
         'Supprime tous les logs de Historique Passé à MaxHistorique, les log futur , et sauvegarde l'image actuelle
         Private Sub SaveHistorique()
-            ' A new step drops any redo entries. Then the oldest entries are trimmed so that,
-            ' after the add, at most MaxHistorique + 1 remain.
+            ' A new step disposes and drops any redo entries. Then the oldest entries are trimmed
+            ' so that, after the add, at most MaxHistorique + 1 remain.
             While Not HistoriqueCourant.Next Is Nothing
+                HistoriqueCourant.Next.Value.Dispose()
                 HistoriqueList.Remove(HistoriqueCourant.Next)
             End While
             While HistoriqueList.Count > MaxHistorique
@@ -340,10 +341,12 @@ Namespace App.Imaging
 
         ''' <summary>
         ''' A resize clears the whole undo history. The picture is copied to the top-left of the new
-        ''' bitmap and cropped if the control shrank.
+        ''' bitmap and cropped if the control shrank. A zero width or height, as in a minimized
+        ''' window, is skipped because Bitmap rejects it, and the history is kept.
         ''' </summary>
         Protected Overrides Sub OnResize(e As EventArgs)
             MyBase.OnResize(e)
+            If Me.Width = 0 OrElse Me.Height = 0 Then Return
             Try
                 If HistoriqueCourant Is Nothing Then
                     FreeHistoriqueFuture()
@@ -391,9 +394,9 @@ Namespace App.Imaging
                     e.Graphics.DrawImage(HistoriqueCourant.Value, 0, 0)
                 Else
                     Using pic As Bitmap = CType(HistoriqueCourant.Value.Clone(), Bitmap)
-                        Using g As Graphics = Graphics.FromImage(pic)
+                        Using g As Graphics = Graphics.FromImage(pic), b As New SolidBrush(Me.ForeColor)
                             s = g.MeasureString(Me.Text, Me.Font).ToSize()
-                            g.DrawString(Me.Text, Me.Font, New SolidBrush(Me.ForeColor), (Width \ 2) - (s.Width \ 2), (Height \ 2) - (s.Height \ 2))
+                            g.DrawString(Me.Text, Me.Font, b, (Width \ 2) - (s.Width \ 2), (Height \ 2) - (s.Height \ 2))
                         End Using
                         e.Graphics.DrawImage(pic, 0, 0)
                     End Using
