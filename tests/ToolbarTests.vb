@@ -116,7 +116,48 @@ Namespace Tests
                 Assert.False(three.GetPanelVisible())
                 ' The panels fill what the strip of tabs leaves.
                 Assert.Equal(25, two.Top)
+
+                ' A replaced panel leaves the host, and its tab shows the new one.
+                host.TabPanels.SetItem(1, one)
+                Assert.False(host.Controls.Contains(three))
+                Ui.Paint(host)
+                Ui.Click(host, 100, 10)
+                Assert.True(one.GetPanelVisible())
             End Using
+        End Sub
+
+        <Fact>
+        Public Sub AGradientFallsBackToAPlainFillAfterTheBrushesAreDisposed()
+            Using bmp As New Bitmap(10, 10), g As Graphics = Graphics.FromImage(bmp)
+                Dim red As New GradientSettings(Color.Red, Color.Blue)
+                GradientRenderer.DrawGradient(g, New Rectangle(0, 0, 10, 10), red)
+                Call New GradientRenderer().DisposeBrushes()
+                GradientRenderer.DrawGradient(g, New Rectangle(0, 0, 10, 10), red)
+                Assert.Equal(Color.Red.ToArgb(), bmp.GetPixel(5, 5).ToArgb())
+            End Using
+        End Sub
+
+        ''' <summary>
+        ''' A designer's container, whose sites answer through a ServiceContainer first.
+        ''' </summary>
+        Private Class DesignContainer
+            Inherits System.ComponentModel.Container
+            Public ReadOnly Services As New System.ComponentModel.Design.ServiceContainer()
+
+            Protected Overrides Function GetService(ByVal service As Type) As Object
+                Return If(Services.GetService(service), MyBase.GetService(service))
+            End Function
+        End Class
+
+        <Fact>
+        Public Sub LoadersWithADesignerSiteAddNewImageListsToItsContainer()
+            Dim container As New DesignContainer()
+            Dim owner As New System.ComponentModel.Component()
+            container.Add(owner)
+            Dim design As New DesignPropertyLoader(owner.Site, Nothing)
+            Dim fallback As New FallbackPropertyLoader(owner.Site, Nothing)
+            Assert.Same(design.GetImageList("icons"), container.Components("icons"))
+            Assert.Same(fallback.GetImageList("stamps"), container.Components("stamps"))
         End Sub
     End Class
 End Namespace

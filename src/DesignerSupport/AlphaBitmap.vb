@@ -210,7 +210,7 @@ Namespace DesignerSupport
 			End If
 			If my_ServiceProvider IsNot Nothing Then
 				' try use ImageCollectionEditor.GetImages(string)
-				Dim imageCollectionEditorType As Type = Type.GetType("System.Windows.Forms.Design.ImageCollectionEditor")
+				Dim imageCollectionEditorType As Type = Type.GetType("System.Windows.Forms.Design.ImageCollectionEditor, System.Design, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b03f5f7f11d50a3a")
 				Dim editor As Object = my_ServiceProvider.GetService(imageCollectionEditorType)
 				If editor IsNot Nothing Then
 					Dim mi As System.Reflection.MethodInfo = imageCollectionEditorType.GetMethod("GetImages", New Type() {GetType(String)})
@@ -424,7 +424,7 @@ Namespace DesignerSupport
 			End If
 			If my_ServiceProvider IsNot Nothing Then
 				' try use ImageCollectionEditor.GetImages(string)
-				Dim imageCollectionEditorType As Type = Type.GetType("System.Windows.Forms.Design.ImageCollectionEditor")
+				Dim imageCollectionEditorType As Type = Type.GetType("System.Windows.Forms.Design.ImageCollectionEditor, System.Design, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b03f5f7f11d50a3a")
 				Dim editor As Object = my_ServiceProvider.GetService(imageCollectionEditorType)
 				If editor IsNot Nothing Then
 					Dim mi As System.Reflection.MethodInfo = imageCollectionEditorType.GetMethod("GetImages", New Type() {GetType(String)})

@@ -70,7 +70,8 @@ Namespace DesignerSupport
 		End Function
 
 		''' <summary>
-		''' Holds one brush per distinct Color, created on first use and kept until DisposeBrushes.
+		''' Holds one brush per distinct Color, created on first use and kept until DisposeBrushes,
+		''' which empties the cache so the next use creates the brush again.
 		''' </summary>
 		Private Shared Function Brush(ByVal sColor As Color) As System.Drawing.Brush
 			If Hash(sColor) Is Nothing Then
@@ -84,6 +85,7 @@ Namespace DesignerSupport
 				For Each sb As SolidBrush In Hash.Values
 					CType(sb, System.Drawing.Brush).Dispose()
 				Next
+				Hash.Clear()
 			End If
 		End Sub
 

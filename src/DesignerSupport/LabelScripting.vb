@@ -79,8 +79,8 @@ Namespace DesignerSupport
         End Function
 
         Public Sub SetItem(ByVal index As Integer, ByVal panel As TabPanel)
-            _list(index) = panel
-            _host.Render()
+            RemoveAt(index)
+            InsertItem(index, panel)
         End Sub
 
         Public ReadOnly Property Count() As Integer Implements ICollection.Count

@@ -175,6 +175,7 @@ Namespace DesignerSupport
                 ' top-left pixel become transparent.
                 imageAttributes.SetColorKey(backColor, backColor)
                 g.DrawImage(Image, rec, 0, 0, Image.Width, Image.Height, GraphicsUnit.Pixel, imageAttributes)
+                imageAttributes.Dispose()
                 Return
             End If
             Dim r As New Rectangle(0, 0, Image.Width, Image.Height)
@@ -257,7 +258,7 @@ Namespace DesignerSupport
             tmpr.Height = CInt(Fix(finalheight))
             ' Text is clipped to the item's rectangle. ResetClip afterwards leaves the Graphics
             ' with no clip at all, whatever clip it had before.
-            g.Clip = New Region(rec)
+            g.SetClip(rec)
             Dim k As Integer
             For k = 0 To strs.Length - 1
                 g.DrawString(strs(k), Script.TextFont, brush, tmpr)
