@@ -9,7 +9,14 @@ Namespace Tests
         Public Sub LoadsPagesKeysAndTheirPropertiesFromALayoutFile()
             Dim loaded As New List(Of Object)
             Dim kb As New VirtualKeyboard()
-            kb.LoadLayoutFile(Layout, Sub(s, e) loaded.Add(s))
+            ' Sizes in the file read the same where the decimal separator is a comma.
+            Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            Try
+                kb.LoadLayoutFile(Layout, Sub(s, e) loaded.Add(s))
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = culture
+            End Try
             Assert.Equal(Color.Black.ToArgb(), kb.BackColor.ToArgb())
             Assert.Equal(1, kb.KeyboardLayouts.Count)
             Dim page As KeyPad = kb.KeyboardLayouts.GetPage(0)
@@ -17,7 +24,7 @@ Namespace Tests
             Assert.Equal(KeyboardLayout.Numeric, page.Layout)
             Assert.Equal(New Size(180, 40), kb.Size)
             Assert.Equal(3, page.Keys.Count)
-            Assert.Equal(4, loaded.Count)
+            Assert.Equal(5, loaded.Count)
             Dim one As KeyButton = page.Keys(0), two As KeyButton = page.Keys(1), del As KeyButton = page.Keys(2)
             Assert.Equal("One", one.Caption)
             Assert.Equal("1", one.KeyText)
@@ -25,6 +32,7 @@ Namespace Tests
             Assert.Equal(Color.LightGray, one.Gradient.GetSecondaryColor())
             Assert.Equal(GradientMode.Vertical, one.Gradient.GetFillStyle())
             Assert.Equal(Color.LightBlue, two.BackColor)
+            Assert.Equal(10.5F, two.Font.Size)
             Assert.Equal(KeyButton.KeyValueMode.UnicodeCommand, del.ValueMode)
             Assert.Equal(Keys.Delete, del.Keys)
             ' The bad Bounds value is skipped and the key keeps the good one.
@@ -79,6 +87,39 @@ Namespace Tests
         End Sub
 
         <Fact>
+        Public Sub KeysModeStillFillsItsKeysAfterTheBrushesAreDisposed()
+            Dim kb As VirtualKeyboard = KeyboardWithTwoKeys(New List(Of String), False)
+            kb.KeyboardLayouts(0).Layout = KeyboardLayout.KeysMode
+            kb.KeyboardLayouts(0).Keys(0).SetGradient(New KeyColorScheme(Color.Red, Color.Red, GradientMode.Vertical))
+            Ui.Paint(kb)
+            Call New KeyGradientRenderer().DisposeKeyBrushes()
+            Assert.True(Near(Color.Red, Ui.Paint(kb).GetPixel(30, 20)))
+        End Sub
+
+        <Fact>
+        Public Sub NewPageAndKeyCollectionsStillResizeAndRedrawTheKeyboard()
+            Using f As New Form()
+                Dim kb As New VirtualKeyboard()
+                f.Controls.Add(kb)
+                f.Show()
+                kb.KeyboardLayouts = New KeyboardPageCollection()
+                Dim page As New KeyPad()
+                kb.KeyboardLayouts.AddPage(page)
+                page.Width = 300
+                page.Height = 40
+                Assert.Equal(New Size(page.Width, page.Height), kb.Size)
+
+                page.Keys = New KeyRowCollection()
+                Dim key As New KeyButton()
+                page.Keys.AddKey(key)
+                Dim paints As Integer = 0
+                AddHandler kb.Paint, Sub(s, e) paints += 1
+                key.SetIsSuspended(True)
+                Assert.Equal(1, paints)
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub AHandlerThatSetsHandledStopsTheSend()
             Dim events As New List(Of String)
             Dim kb As VirtualKeyboard = KeyboardWithTwoKeys(events, True)
@@ -94,7 +135,7 @@ Namespace Tests
             Dim rules As New Dictionary(Of String, String) From {
                 {"(((((a)))))", "s12688"}, {"a)", "s12720"}, {"++a", "s12754"}, {"^^a", "s12804"},
                 {"%%a", "s12854"}, {"{abc", "s12904"}, {"{}x", "s12938"}, {"{a b c}", "s12992"},
-                {"{nosuchkey}", "s13054nosuchkeys13076"}}
+                {"{nosuchkey}", "s13054nosuchkeys13076"}, {"(((+(a+b))))", "s12754"}}
             For Each rule As KeyValuePair(Of String, String) In rules
                 Dim ex As ArgumentException = Assert.Throws(Of ArgumentException)(Sub() KeySender.SendKeySequence(rule.Key))
                 Assert.Equal(rule.Value, ex.Message)

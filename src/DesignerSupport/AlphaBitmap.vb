@@ -69,9 +69,9 @@ Namespace DesignerSupport
 				j += 1
 			Loop
 			' Everything from the first letter onward is dropped, so "10px" and "10pt" both give
-			' 10. This Font constructor always uses points. The number is read with the current
-			' culture.
-			Dim fHeight As Single = Convert.ToSingle(sheight.Substring(0, j).Trim())
+			' 10. This Font constructor always uses points. The number is read with the invariant
+			' culture, so "10.5pt" gives 10.5 on every machine.
+			Dim fHeight As Single = Convert.ToSingle(sheight.Substring(0, j).Trim(), Globalization.CultureInfo.InvariantCulture)
 			Dim fs As FontStyle = 0
 			If 0 < sStyle.Length AndAlso sStyle.StartsWith("style=") Then
 				' "style=" puts '=' at index 5, so this search finds it there.
@@ -301,9 +301,9 @@ Namespace DesignerSupport
 				End If
 				k += 1
 			Loop
-			' The unit suffix is dropped, and the number is read with the current culture as a
+			' The unit suffix is dropped, and the number is read with the invariant culture as a
 			' size in points.
-			Dim fHeight As Single = Convert.ToSingle(sheight.Substring(0, k).Trim())
+			Dim fHeight As Single = Convert.ToSingle(sheight.Substring(0, k).Trim(), Globalization.CultureInfo.InvariantCulture)
 			Dim fs As FontStyle = 0
 			If 0 < sStyle.Length AndAlso sStyle.StartsWith("style=") Then
 				k = sStyle.IndexOf("="c, 5)

@@ -100,12 +100,13 @@ Namespace DesignerSupport
 			End If
 
 			Dim rectTop As Rectangle = rc
-			' Both halves are Height \ 2 rows tall. For Height 21 the top covers Y..Y+9 and the
-			' bottom Y+10..Y+19, and row Y+20 is left as is.
+			' The top half is Height \ 2 rows tall and the bottom takes the rest. For Height 21 the
+			' top covers Y..Y+9 and the bottom Y+10..Y+20.
 			rectTop.Height \= 2
 
 			Dim rectBottom As Rectangle = rectTop
 			rectBottom.Location = New Point(rc.X, rc.Y + rc.Height \ 2)
+			rectBottom.Height = rc.Height - rectTop.Height
 
 			Dim topStartColor As Color = GetColorVeryLight(startColor)
 			Dim topEndColor As Color = GetColorPerforatedLight(startColor)

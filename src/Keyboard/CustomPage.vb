@@ -143,7 +143,10 @@ Public Class KeyPad : Implements IDisposable
             Return Me._keyList
         End Get
         Set(ByVal Value As KeyRowCollection)
+            RemoveHandler Me._keyList.RefreshKeyRequired, AddressOf KeyList_RefreshKeyRequired
             Me._keyList = Value
+            Me._keyList._owner = Me._skin
+            AddHandler Me._keyList.RefreshKeyRequired, AddressOf KeyList_RefreshKeyRequired
         End Set
     End Property
 
@@ -556,6 +559,7 @@ Public Class KeyPad : Implements IDisposable
             Next
 
             g.Clip = clipold
+            clipold.Dispose()
 
             clipnw.Dispose()
             clipnw = Nothing
@@ -636,6 +640,7 @@ Public Class KeyPad : Implements IDisposable
                 Dim ia As New Imaging.ImageAttributes
 
                 g.DrawImage(Me._pictureOnSkin, r, 0, 0, Me._pictureOnSkin.Width, Me._pictureOnSkin.Height, GraphicsUnit.Pixel, ia)
+                ia.Dispose()
 
             End If
 
@@ -678,6 +683,7 @@ Public Class KeyPad : Implements IDisposable
                     End If
 
                 Next
+                ia2.Dispose()
 
             End If
 
@@ -701,6 +707,7 @@ Public Class KeyPad : Implements IDisposable
 
             Dim ia As New Imaging.ImageAttributes
             g.DrawImage(pic, r, 0, 0, pic.Width, pic.Height, GraphicsUnit.Pixel, ia)
+            ia.Dispose()
 
         Else
 

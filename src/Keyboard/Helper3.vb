@@ -69,7 +69,7 @@ Namespace Keyboard
 
 		''' <summary>
 		''' Caches one SolidBrush per Color value for the life of the process, or until
-		''' DisposeKeyBrushes is called.
+		''' DisposeKeyBrushes disposes and forgets them all.
 		''' </summary>
 		Private Shared Function Brush(ByVal sColor As Color) As System.Drawing.Brush
 
@@ -85,6 +85,7 @@ Namespace Keyboard
 
 					CType(sb, System.Drawing.Brush).Dispose()
 				Next
+				Hash.Clear()
 			End If
 		End Sub
 
@@ -100,12 +101,13 @@ Namespace Keyboard
 			End If
 
 			Dim rectTop As Rectangle = rc
-			' Both halves are Height \ 2 tall. For Height 9 the top covers Y..Y+3 and the bottom
-			' Y+4..Y+7, leaving row Y+8.
+			' The top half is Height \ 2 tall and the bottom takes the rest. For Height 9 the top
+			' covers Y..Y+3 and the bottom Y+4..Y+8.
 			rectTop.Height \= 2
 
 			Dim rectBottom As Rectangle = rectTop
 			rectBottom.Location = New Point(rc.X, rc.Y + rc.Height \ 2)
+			rectBottom.Height = rc.Height - rectTop.Height
 
 			Dim topStartColor As Color = GetColorVeryLight(startColor)
 			Dim topEndColor As Color = GetColorPerforatedLight(startColor)

@@ -621,14 +621,14 @@ Friend Class ValueDeserializer
         nTokIndex = 0
         ' The size ends at the first letter, so the unit is ignored and the size is always in
         ' points. An empty size, as in "Arial,", makes Convert.ToSingle throw. The number is read
-        ' with the current culture.
+        ' with the invariant culture, as the "12.75pt" default is written.
         While nTokIndex < nTokLen
             If Char.IsLetter(strSize.Chars(nTokIndex)) Then
                 Exit While
             End If
             nTokIndex += 1
         End While
-        flSize = Convert.ToSingle(strSize.Substring(0, nTokIndex).Trim())
+        flSize = Convert.ToSingle(strSize.Substring(0, nTokIndex).Trim(), CultureInfo.InvariantCulture)
 
         Dim oFontStyle As FontStyle = FontStyle.Regular
         Dim arXXX() As String

@@ -23,8 +23,8 @@ Namespace Keyboard
         ''' </summary>
         Private Const KeyDownFlag As Integer = 0
         Private Const KeyUpFlag As Integer = 2
-        'state value of a modifier that is held down
-        Private Const ModifierHeld As Integer = 4
+        'state value of a modifier that is held down, above the deepest group level (4)
+        Private Const ModifierHeld As Integer = 5
 
         ''' <summary>
         ''' Shift state set by PressShift and ReleaseShift and read by SendCharacter. It is shared
@@ -70,8 +70,8 @@ Namespace Keyboard
         ''' <summary>
         ''' For each modifier whose state equals level, the state becomes update. A key-up is sent
         ''' only when update is 0, so moving a held modifier to another level sends nothing and the
-        ''' key stays down. Example: for "+(ab)", '+' sets Shift to 4, '(' moves it to 1, the
-        ''' ReleaseModifiers(4) after 'a' and 'b' finds nothing, and ')' releases level 1.
+        ''' key stays down. Example: for "+(ab)", '+' sets Shift to 5, '(' moves it to 1, the
+        ''' ReleaseModifiers(5) after 'a' and 'b' finds nothing, and ')' releases level 1.
         ''' </summary>
         Private Shared Sub UpdateModifiers(ByVal modifiers As Byte(), ByVal level As Integer, ByVal update As Byte)
             If modifiers(IndexShift) = level Then
@@ -102,10 +102,9 @@ Namespace Keyboard
 #Region "Public functions to Control the Emulation of keyboard"
         ''' <summary>
         ''' Sends a SendKeys-style string. + ^ % hold Shift, Control and Alt for the next keystroke
-        ''' only, parentheses extend them over a group, ~ is Enter, {name} or {name n} sends a named
+        ''' only, parentheses extend them over a group, ~ is Enter, {name} or {name n} presses a named
         ''' key n times, and {}} sends '}'. On an ArgumentException or FormatException, keys already
-        ''' sent stay sent and held modifiers are not released, because the final ReleaseModifiers
-        ''' is never reached.
+        ''' sent stay sent, and held modifiers are still released.
         ''' </summary>
         Public Shared Sub SendKeySequence(ByVal str As String)
             Dim modifiers(2) As Byte
@@ -114,112 +113,128 @@ Namespace Keyboard
             Dim position As Integer = 0
             Dim parenthesisLevel As Byte = 0
 
-            While position < str.Length
-                currentCharacter = str.Chars(position)
+            Try
+                While position < str.Length
+                    currentCharacter = str.Chars(position)
 
-                Select Case currentCharacter
-                    Case "("c
-                        ' Checked before the increment, so levels run from 1 to 4. A deeper group
-                        ' throws.
-                        If parenthesisLevel > 3 Then Throw New ArgumentException(ProcessMemoryHelper.ReadEncodedString(12688))
-                        parenthesisLevel = CByte(parenthesisLevel + 1)
-                        ' Moves modifiers held by a prefix to this group's level, so they survive
-                        ' the per-keystroke release until the matching ')'.
-                        UpdateModifiers(modifiers, ModifierHeld, parenthesisLevel)
-                    Case ")"c
-                        If parenthesisLevel < 1 Then Throw New ArgumentException(ProcessMemoryHelper.ReadEncodedString(12720))
-                        ReleaseModifiers(modifiers, parenthesisLevel)
-                        parenthesisLevel = CByte(parenthesisLevel - 1)
-                    Case "+"c
-                        ' Shift
-                        If modifiers(IndexShift) <> 0 Then Throw New ArgumentException(ProcessMemoryHelper.ReadEncodedString(12754))
-                        modifiers(IndexShift) = ModifierHeld
-                        KeyEvent(VkShift, KeyDownFlag)
-                    Case "^"c
-                        ' Control
-                        If modifiers(IndexControl) <> 0 Then Throw New ArgumentException(ProcessMemoryHelper.ReadEncodedString(12804))
-                        modifiers(IndexControl) = ModifierHeld
-                        KeyEvent(VkControl, KeyDownFlag)
-                    Case "%"c
-                        ' Alt
-                        If modifiers(IndexAlt) <> 0 Then Throw New ArgumentException(ProcessMemoryHelper.ReadEncodedString(12854))
-                        modifiers(IndexAlt) = ModifierHeld
-                        KeyEvent(VkMenu, KeyDownFlag)
-                    Case "~"c
-                        ' Return key.
-                        SendKeyStroke(13, modifiers)
-                    Case "{"c
-                        position += 1
-                        closingIndex = str.IndexOf("}"c, position)
-                        If closingIndex < 0 Then
-                            Throw New ArgumentException(ProcessMemoryHelper.ReadEncodedString(12904))
-                        End If
-
-                        Dim keys As String
-                        keys = str.Substring(position, closingIndex - position)
-
-                        ' The only valid empty case is "{}}". The first '}' was found right after
-                        ' '{', and the next character must be another '}'.
-                        If keys.Length = 0 Then
+                    Select Case currentCharacter
+                        Case "("c
+                            ' Checked before the increment, so levels run from 1 to 4. A deeper group
+                            ' throws.
+                            If parenthesisLevel > 3 Then Throw New ArgumentException(ProcessMemoryHelper.ReadEncodedString(12688))
+                            parenthesisLevel = CByte(parenthesisLevel + 1)
+                            ' Moves modifiers held by a prefix to this group's level, so they survive
+                            ' the per-keystroke release until the matching ')'.
+                            UpdateModifiers(modifiers, ModifierHeld, parenthesisLevel)
+                        Case ")"c
+                            If parenthesisLevel < 1 Then Throw New ArgumentException(ProcessMemoryHelper.ReadEncodedString(12720))
+                            ReleaseModifiers(modifiers, parenthesisLevel)
+                            parenthesisLevel = CByte(parenthesisLevel - 1)
+                        Case "+"c
+                            ' Shift
+                            If modifiers(IndexShift) <> 0 Then Throw New ArgumentException(ProcessMemoryHelper.ReadEncodedString(12754))
+                            modifiers(IndexShift) = ModifierHeld
+                            KeyEvent(VkShift, KeyDownFlag)
+                        Case "^"c
+                            ' Control
+                            If modifiers(IndexControl) <> 0 Then Throw New ArgumentException(ProcessMemoryHelper.ReadEncodedString(12804))
+                            modifiers(IndexControl) = ModifierHeld
+                            KeyEvent(VkControl, KeyDownFlag)
+                        Case "%"c
+                            ' Alt
+                            If modifiers(IndexAlt) <> 0 Then Throw New ArgumentException(ProcessMemoryHelper.ReadEncodedString(12854))
+                            modifiers(IndexAlt) = ModifierHeld
+                            KeyEvent(VkMenu, KeyDownFlag)
+                        Case "~"c
+                            ' Return key.
+                            SendKeyStroke(13, modifiers)
+                        Case "{"c
                             position += 1
-
-                            If str.Length > position AndAlso str.Chars(position) = "}"c Then
-                                SendKeyStroke(125, modifiers)
-                            Else
-                                Throw New ArgumentException(ProcessMemoryHelper.ReadEncodedString(12938))
-                            End If
-                        Else
-                            ' We know that at least one character is enclosed in curly braces.
-                            position += keys.Length
-
-                            Dim totalKeyPresses As Integer
-                            Dim items() As String
-                            Dim keyCode As Integer
-                            Dim keyPress As Integer
-
-                            ' Splits on single spaces. "{TAB 3}" gives a name and a count of 3,
-                            ' while two spaces produce three items and throw. A non-numeric count
-                            ' throws FormatException, and a count of 0 or less sends nothing.
-                            items = keys.Split(New Char() {" "c})
-
-                            If items.Length > 2 Then
-                                Throw New ArgumentException(ProcessMemoryHelper.ReadEncodedString(12992))
-                            End If
-                            If items.Length = 2 Then
-                                ' Get the first element as the key
-                                keys = items(0)
-                                ' Get the next element as the number of times to repeat input
-                                totalKeyPresses = Convert.ToInt32(items(1))
-                            Else
-                                totalKeyPresses = 1
+                            closingIndex = str.IndexOf("}"c, position)
+                            If closingIndex < 0 Then
+                                Throw New ArgumentException(ProcessMemoryHelper.ReadEncodedString(12904))
                             End If
 
-                            keyCode = LookupKeyCode(keys)
+                            Dim keys As String
+                            keys = str.Substring(position, closingIndex - position)
 
-                            ' A single character that is not in the table is sent as the low byte
-                            ' of its code. For example, "{a}" sends 97.
-                            If keyCode < 0 Then
-                                ' Couldn't map the key.
-                                If keys.Length = 1 Then
-                                    keyCode = CByte(AscW(keys.Chars(0)) And &HFF)
+                            ' The only valid empty case is "{}}". The first '}' was found right after
+                            ' '{', and the next character must be another '}'.
+                            If keys.Length = 0 Then
+                                position += 1
+
+                                If str.Length > position AndAlso str.Chars(position) = "}"c Then
+                                    SendKeyStroke(125, modifiers)
                                 Else
-                                    Throw New ArgumentException(ProcessMemoryHelper.ReadEncodedString(13054) & keys & ProcessMemoryHelper.ReadEncodedString(13076))
+                                    Throw New ArgumentException(ProcessMemoryHelper.ReadEncodedString(12938))
                                 End If
-                            End If
-                            For keyPress = 0 To totalKeyPresses - 1
-                                SendKeyStroke(CByte(keyCode), modifiers)
-                            Next
-                        End If
-                    Case Else
-                        ' Only the low byte is kept. 'é' (U+00E9) sends &HE9, and U+20AC sends
-                        ' &HAC.
-                        SendKeyStroke(CByte(AscW(currentCharacter) And &HFF), modifiers)
-                End Select
-                position += 1
-            End While
+                            Else
+                                ' We know that at least one character is enclosed in curly braces.
+                                position += keys.Length
 
-            ' if a SHIFT, CTRL or ALT key is still held, release it.
-            ReleaseModifiers(modifiers, ModifierHeld)
+                                Dim totalKeyPresses As Integer
+                                Dim items() As String
+                                Dim keyCode As Integer
+                                Dim keyPress As Integer
+
+                                ' Splits on single spaces. "{TAB 3}" gives a name and a count of 3,
+                                ' while two spaces produce three items and throw. A non-numeric count
+                                ' throws FormatException, and a count of 0 or less sends nothing.
+                                items = keys.Split(New Char() {" "c})
+
+                                If items.Length > 2 Then
+                                    Throw New ArgumentException(ProcessMemoryHelper.ReadEncodedString(12992))
+                                End If
+                                If items.Length = 2 Then
+                                    ' Get the first element as the key
+                                    keys = items(0)
+                                    ' Get the next element as the number of times to repeat input
+                                    totalKeyPresses = Convert.ToInt32(items(1))
+                                Else
+                                    totalKeyPresses = 1
+                                End If
+
+                                keyCode = LookupKeyCode(keys)
+                                Dim isVirtualKey As Boolean = keyCode >= 0
+
+                                ' A single character that is not in the table is sent as the low byte
+                                ' of its code. For example, "{a}" sends 97.
+                                If keyCode < 0 Then
+                                    ' Couldn't map the key.
+                                    If keys.Length = 1 Then
+                                        keyCode = CByte(AscW(keys.Chars(0)) And &HFF)
+                                    Else
+                                        Throw New ArgumentException(ProcessMemoryHelper.ReadEncodedString(13054) & keys & ProcessMemoryHelper.ReadEncodedString(13076))
+                                    End If
+                                End If
+                                For keyPress = 0 To totalKeyPresses - 1
+                                    If isVirtualKey Then
+                                        ' A named key is a virtual key, pressed and released as
+                                        ' the real key is, then a bare prefix is released.
+                                        PressKey(CByte(keyCode))
+                                        ReleaseKey(CByte(keyCode))
+                                        ReleaseModifiers(modifiers, ModifierHeld)
+                                    Else
+                                        SendKeyStroke(CByte(keyCode), modifiers)
+                                    End If
+                                Next
+                            End If
+                        Case Else
+                            ' Only the low byte is kept. 'é' (U+00E9) sends &HE9, and U+20AC sends
+                            ' &HAC.
+                            SendKeyStroke(CByte(AscW(currentCharacter) And &HFF), modifiers)
+                    End Select
+                    position += 1
+                End While
+            Finally
+                ' if a SHIFT, CTRL or ALT key is still held, by a prefix or by a group that an
+                ' error left open, release it.
+                While parenthesisLevel > 0
+                    ReleaseModifiers(modifiers, parenthesisLevel)
+                    parenthesisLevel = CByte(parenthesisLevel - 1)
+                End While
+                ReleaseModifiers(modifiers, ModifierHeld)
+            End Try
         End Sub
 
         ''' <summary>
@@ -266,7 +281,7 @@ Namespace Keyboard
             Dim upper As String
             ' While Shift is held the character is upper-cased. For example, 97 becomes 65. Only
             ' the low 16 bits are used.
-            If _modifierState(IndexShift) = ModifierHeld Then
+            If modifiers(IndexShift) = ModifierHeld Then
                 c = ChrW(CInt(character And &HFFFFUI))
                 upper = c.ToString().ToUpper()
                 character = AscW(upper.ToCharArray()(0))

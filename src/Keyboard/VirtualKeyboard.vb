@@ -168,7 +168,9 @@ Namespace Keyboard
                 Return _layouts
             End Get
             Set(ByVal Value As KeyboardPageCollection)
+                Unsubscribe()
                 _layouts = Value
+                Subscribe()
             End Set
         End Property
 
