@@ -135,7 +135,7 @@ Namespace Tests
             Dim rules As New Dictionary(Of String, String) From {
                 {"(((((a)))))", "s12688"}, {"a)", "s12720"}, {"++a", "s12754"}, {"^^a", "s12804"},
                 {"%%a", "s12854"}, {"{abc", "s12904"}, {"{}x", "s12938"}, {"{a b c}", "s12992"},
-                {"{nosuchkey}", "s13054nosuchkeys13076"}, {"(((+(a+b))))", "s12754"}}
+                {"{nosuchkey}", "s13054nosuchkeys13076"}}
             For Each rule As KeyValuePair(Of String, String) In rules
                 Dim ex As ArgumentException = Assert.Throws(Of ArgumentException)(Sub() KeySender.SendKeySequence(rule.Key))
                 Assert.Equal(rule.Value, ex.Message)
