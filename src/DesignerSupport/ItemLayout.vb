@@ -82,32 +82,32 @@ Namespace DesignerSupport
             Return False
         End Function
 
-        Protected Sub DrawItem(ByVal g As Graphics, ByVal rec As Rectangle, ByVal Script As ToolbarItem, ByVal draw As Boolean)
-            If Script.BackColor <> Color.Transparent Then
+        Protected Sub DrawItem(ByVal g As Graphics, ByVal rec As Rectangle, ByVal item As ToolbarItem, ByVal draw As Boolean)
+            If item.BackColor <> Color.Transparent Then
                 Dim rect As Rectangle = rec
-                Using brush As New SolidBrush(Script.BackColor)
+                Using brush As New SolidBrush(item.BackColor)
                     g.FillRectangle(brush, rect)
                 End Using
             End If
-            If DrawFace IsNot Nothing Then DrawFace(g, rec, Script)
-            If Script.LabelImage Is Nothing AndAlso Script.ShowBorder Then
+            If DrawFace IsNot Nothing Then DrawFace(g, rec, item)
+            If item.LabelImage Is Nothing AndAlso item.ShowBorder Then
                 Dim r As Rectangle = rec
                 ' Shrinking by one pixel keeps the right and bottom strokes inside rec.
                 r.Inflate(-1, -1)
-                Using pen As New Pen(Script.BorderColor)
-                    DrawBorder(g, pen, Script.BorderColor, r, LabelSize)
+                Using pen As New Pen(item.BorderColor)
+                    DrawBorder(g, pen, item.BorderColor, r, LabelSize)
                 End Using
             End If
             ' LabelImage is used only when ShowBorder is also set; otherwise LabelImageDisabled is
             ' drawn if present. GetItemImageSize makes the same choice, so the two must stay in
             ' step.
-            If Not Script.LabelImage Is Nothing AndAlso Script.ShowBorder Then
-                DrawItemImage(g, Script, Script.LabelImage, rec)
-            ElseIf Not Script.LabelImageDisabled Is Nothing Then
-                DrawItemImage(g, Script, Script.LabelImageDisabled, rec)
+            If Not item.LabelImage Is Nothing AndAlso item.ShowBorder Then
+                DrawItemImage(g, item, item.LabelImage, rec)
+            ElseIf Not item.LabelImageDisabled Is Nothing Then
+                DrawItemImage(g, item, item.LabelImageDisabled, rec)
             End If
             ' An image item's Text names it and is not drawn.
-            If Script.MemberType <> ItemStyle.Image Then DrawItemText(g, Script, rec)
+            If item.MemberType <> ItemStyle.Image Then DrawItemText(g, item, rec)
         End Sub
 
         ''' <summary>
@@ -152,15 +152,15 @@ Namespace DesignerSupport
             b = Nothing
         End Sub
 
-        Protected Function GetItemImageSize(ByVal Script As ToolbarItem) As Size
+        Protected Function GetItemImageSize(ByVal item As ToolbarItem) As Size
             Dim return_size As Size = Size.Empty
             ' This mirrors the image choice in DrawItem so layout sizes match what is drawn. It
             ' returns Size.Empty when neither image applies, which gives Scaled and Original items
             ' zero size.
-            If Not Script.LabelImage Is Nothing AndAlso Script.ShowBorder Then
-                return_size = Script.LabelImage.Size
-            ElseIf Not Script.LabelImageDisabled Is Nothing Then
-                return_size = Script.LabelImageDisabled.Size
+            If Not item.LabelImage Is Nothing AndAlso item.ShowBorder Then
+                return_size = item.LabelImage.Size
+            ElseIf Not item.LabelImageDisabled Is Nothing Then
+                return_size = item.LabelImageDisabled.Size
             End If
             Return return_size
         End Function
@@ -182,31 +182,31 @@ Namespace DesignerSupport
             g.DrawImage(Image, rec, r, GraphicsUnit.Pixel)
         End Sub
 
-        Private Function DrawItemImage(ByVal g As Graphics, ByVal Script As ToolbarItem, ByVal Image As Image, ByVal r As Rectangle) As Rectangle
-            Dim rec As Rectangle = GetImageBounds(Script, Image)
+        Private Function DrawItemImage(ByVal g As Graphics, ByVal item As ToolbarItem, ByVal Image As Image, ByVal r As Rectangle) As Rectangle
+            Dim rec As Rectangle = GetImageBounds(item, Image)
             rec.X = rec.X + r.X
             rec.Y = rec.Y + r.Y
-            DrawImage(g, Image, rec, Script.UseTransparentColor)
+            DrawImage(g, Image, rec, item.UseTransparentColor)
             Return rec
         End Function
 
-        Private Function GetImageBounds(ByVal Script As ToolbarItem, ByVal Image As Image) As Rectangle
+        Private Function GetImageBounds(ByVal item As ToolbarItem, ByVal Image As Image) As Rectangle
             Dim size1 As Size
             Dim return_rec As Rectangle
             ' Stretched images fill the item's ControlRectangle. The rectangle is relative here,
             ' and DrawItemImage adds the item's position.
-            If Script.StretchImage Then
-                return_rec = New Rectangle(0, 0, Script.ControlRectangle.Width, Script.ControlRectangle.Height)
+            If item.StretchImage Then
+                return_rec = New Rectangle(0, 0, item.ControlRectangle.Width, item.ControlRectangle.Height)
             Else
                 size1 = Image.Size
                 ' Any mode other than Original scales the image's own size by ScaleFactor,
                 ' including items laid out from LabelImageSize.
-                If Script.LabelImageScale <> ItemStyle.Original Then
+                If item.LabelImageScale <> ItemStyle.Original Then
                     size1.Height = CInt(Fix(size1.Height * ToolbarControl.ScaleFactor.Height))
                     size1.Width = CInt(Fix(size1.Width * ToolbarControl.ScaleFactor.Width))
                 End If
                 Dim X1, Y1 As Integer
-                GetAlignedOrigin(Script.LabelImagePosition, Script.ControlRectangle, size1, X1, Y1)
+                GetAlignedOrigin(item.LabelImagePosition, item.ControlRectangle, size1, X1, Y1)
                 return_rec = New Rectangle(X1, Y1, size1.Width, size1.Height)
             End If
             Return return_rec
@@ -228,19 +228,19 @@ Namespace DesignerSupport
             Return a.GetPixel(0, 0)
         End Function
 
-        Protected Sub DrawItemText(ByVal g As Graphics, ByVal Script As ToolbarItem, ByVal rec As Rectangle)
-            If Script.Text Is Nothing OrElse Script.Text.Length = 0 Then
+        Protected Sub DrawItemText(ByVal g As Graphics, ByVal item As ToolbarItem, ByVal rec As Rectangle)
+            If item.Text Is Nothing OrElse item.Text.Length = 0 Then
                 Return
             End If
-            Dim brush As New SolidBrush(Script.TextColor)
+            Dim brush As New SolidBrush(item.TextColor)
             ' A literal backslash followed by n becomes a line break inside a piece. Every other
             ' backslash starts a new drawn line.
-            Dim texe As String = Script.Text.Replace("\n", vbCrLf)
+            Dim texe As String = item.Text.Replace("\n", vbCrLf)
             Dim strs() As String = texe.Split("\"c)
             Dim sze As SizeF = New SizeF(0, 0), finalwidth As Single = 0, finalheight As Single = 0
             Dim i As Integer
             For i = 0 To strs.Length - 1
-                sze = g.MeasureString(strs(i), Script.TextFont)
+                sze = g.MeasureString(strs(i), item.TextFont)
                 If finalwidth < sze.Width Then
                     finalwidth = sze.Width
                 End If
@@ -250,7 +250,7 @@ Namespace DesignerSupport
             Next
             sze = New SizeF(finalwidth, finalheight * strs.Length)
             Dim X1, Y1 As Integer
-            GetTextOrigin(Script, rec, sze, X1, Y1)
+            GetTextOrigin(item, rec, sze, X1, Y1)
             ' Each line gets a box one line tall and steps down by the tallest line height. For
             ' three lines measured at 15.6 pixels, the block used for alignment is 46.8 tall and
             ' each line moves 15 pixels down.
@@ -261,7 +261,7 @@ Namespace DesignerSupport
             g.SetClip(rec)
             Dim k As Integer
             For k = 0 To strs.Length - 1
-                g.DrawString(strs(k), Script.TextFont, brush, tmpr)
+                g.DrawString(strs(k), item.TextFont, brush, tmpr)
                 tmpr.Y = tmpr.Y + CInt(Fix(finalheight))
             Next
             g.ResetClip()
@@ -269,8 +269,8 @@ Namespace DesignerSupport
             brush = Nothing
         End Sub
 
-        Protected Sub GetTextOrigin(ByVal Script As ToolbarItem, ByVal rec As Rectangle, ByVal size As SizeF, ByRef X As Integer, ByRef Y As Integer)
-            GetAlignedPosition(Script.TextAlignment, rec, size, X, Y)
+        Protected Sub GetTextOrigin(ByVal item As ToolbarItem, ByVal rec As Rectangle, ByVal size As SizeF, ByRef X As Integer, ByRef Y As Integer)
+            GetAlignedPosition(item.TextAlignment, rec, size, X, Y)
         End Sub
 
         ''' <summary>
@@ -352,26 +352,26 @@ Namespace DesignerSupport
             Dim startpoint As New Point(rec.Location.X - zoom, rec.Location.Y)
             Dim i As Integer, count As Integer = _items.Count
             For i = 0 To count - 1
-                Dim Script As ToolbarItem = _items.Item(i)
-                If Not Script.Enable Then
+                Dim item As ToolbarItem = _items.Item(i)
+                If Not item.Enable Then
                     Continue For
                 End If
                 If Not _selectedItem Is Nothing Then
-                    Selected = _selectedItem.Equals(Script)
+                    Selected = _selectedItem.Equals(item)
                 End If
-                If Script.LabelImageScale = ItemStyle.Scaled Then
-                    size1 = GetItemImageSize(Script)
+                If item.LabelImageScale = ItemStyle.Scaled Then
+                    size1 = GetItemImageSize(item)
                     size1 = New Size(CInt(Fix(size1.Width * ToolbarControl.ScaleFactor.Width)), CInt(Fix(size1.Height * ToolbarControl.ScaleFactor.Height)))
-                ElseIf Script.LabelImageScale = ItemStyle.Original Then
-                    size1 = GetItemImageSize(Script)
+                ElseIf item.LabelImageScale = ItemStyle.Original Then
+                    size1 = GetItemImageSize(item)
                 Else
-                    size1 = Script.LabelImageSize
+                    size1 = item.LabelImageSize
                     size1 = New Size(CInt(Fix(size1.Width * ToolbarControl.ScaleFactor.Width)), CInt(Fix(size1.Height * ToolbarControl.ScaleFactor.Height)))
                 End If
                 Dim rec1 As New Rectangle(startpoint.X, startpoint.Y, size1.Width, size1.Height)
-                Script.ControlRectangle = rec1
+                item.ControlRectangle = rec1
                 If (rec1.X <= rec.Right AndAlso rec1.X >= rec.X) OrElse (rec1.Right >= rec.X AndAlso rec1.Right <= rec.Right) Then
-                    DrawItem(g, rec1, Script, Selected)
+                    DrawItem(g, rec1, item, Selected)
                 End If
                 startpoint = New Point(rec1.Right, rec1.Y)
                 return_rec.Width = return_rec.Width + rec1.Width
@@ -389,25 +389,25 @@ Namespace DesignerSupport
             Dim startpoint As New Point(rec.Location.X - zoom, rec.Location.Y)
             Dim i As Integer, count As Integer = _items.Count
             For i = 0 To count - 1
-                Dim Script As ToolbarItem = _items.Item(i)
+                Dim item As ToolbarItem = _items.Item(i)
                 ' Disabled items take no space and keep whatever ControlRectangle they had.
-                If Not Script.Enable Then
+                If Not item.Enable Then
                     Continue For
                 End If
                 ' Scaled uses the chosen image's size times ScaleFactor, Original uses it
                 ' unchanged, and any other mode uses LabelImageSize times ScaleFactor. Fix
                 ' truncates, so 33 pixels at a factor of 1.5 gives 49.
-                If Script.LabelImageScale = ItemStyle.Scaled Then
-                    size1 = GetItemImageSize(Script)
+                If item.LabelImageScale = ItemStyle.Scaled Then
+                    size1 = GetItemImageSize(item)
                     size1 = New Size(CInt(Fix(size1.Width * ToolbarControl.ScaleFactor.Width)), CInt(Fix(size1.Height * ToolbarControl.ScaleFactor.Height)))
-                ElseIf Script.LabelImageScale = ItemStyle.Original Then
-                    size1 = GetItemImageSize(Script)
+                ElseIf item.LabelImageScale = ItemStyle.Original Then
+                    size1 = GetItemImageSize(item)
                 Else
-                    size1 = Script.LabelImageSize
+                    size1 = item.LabelImageSize
                     size1 = New Size(CInt(Fix(size1.Width * ToolbarControl.ScaleFactor.Width)), CInt(Fix(size1.Height * ToolbarControl.ScaleFactor.Height)))
                 End If
                 rec1 = New Rectangle(startpoint.X, startpoint.Y, size1.Width, size1.Height)
-                Script.ControlRectangle = rec1
+                item.ControlRectangle = rec1
                 startpoint = New Point(rec1.Right, rec1.Y)
                 return_rec.Width = return_rec.Width + rec1.Width
             Next
@@ -425,18 +425,18 @@ Namespace DesignerSupport
             If offset < 0 Then
                 offset = 0
             End If
-            Dim ii As Integer, Script1 As ToolbarItem
+            Dim ii As Integer, alignedItem As ToolbarItem
             For ii = 0 To count - 1
-                Script1 = _items.Item(ii)
-                If Script1.Enable Then
+                alignedItem = _items.Item(ii)
+                If alignedItem.Enable Then
                     ' ControlRectangle is rewritten before DrawItem because image bounds and
                     ' stretching read their size and position from the item itself.
-                    rec1 = LabelRecPlus(Script1.ControlRectangle, offset, rec)
-                    Script1.ControlRectangle = rec1
+                    rec1 = LabelRecPlus(alignedItem.ControlRectangle, offset, rec)
+                    alignedItem.ControlRectangle = rec1
                     ' Items partly outside rec are still drawn as long as one horizontal edge lies
                     ' within it.
                     If (rec1.X <= rec.Right AndAlso rec1.X >= rec.X) OrElse (rec1.Right >= rec.X AndAlso rec1.Right <= rec.Right) Then
-                        DrawItem(g, rec1, Script1, Selected)
+                        DrawItem(g, rec1, alignedItem, Selected)
                     End If
                 End If
             Next
@@ -484,26 +484,26 @@ Namespace DesignerSupport
             Dim startpoint As New Point(rec.Location.X, rec.Location.Y - zoom)
             Dim i As Integer, count As Integer = _items.Count
             For i = 0 To count - 1
-                Dim Script As ToolbarItem = _items.Item(i)
-                If Not Script.Enable Then
+                Dim item As ToolbarItem = _items.Item(i)
+                If Not item.Enable Then
                     Continue For
                 End If
                 If Not _selectedItem Is Nothing Then
-                    Selected = _selectedItem.Equals(Script)
+                    Selected = _selectedItem.Equals(item)
                 End If
-                If Script.LabelImageScale = ItemStyle.Scaled Then
-                    size1 = GetItemImageSize(Script)
+                If item.LabelImageScale = ItemStyle.Scaled Then
+                    size1 = GetItemImageSize(item)
                     size1 = New Size(CInt(Fix(size1.Width * ToolbarControl.ScaleFactor.Width)), CInt(Fix(size1.Height * ToolbarControl.ScaleFactor.Height)))
-                ElseIf Script.LabelImageScale = ItemStyle.Original Then
-                    size1 = GetItemImageSize(Script)
+                ElseIf item.LabelImageScale = ItemStyle.Original Then
+                    size1 = GetItemImageSize(item)
                 Else
-                    size1 = Script.LabelImageSize
+                    size1 = item.LabelImageSize
                     size1 = New Size(CInt(Fix(size1.Width * ToolbarControl.ScaleFactor.Width)), CInt(Fix(size1.Height * ToolbarControl.ScaleFactor.Height)))
                 End If
                 Dim rec1 As New Rectangle(startpoint.X, startpoint.Y, size1.Width, size1.Height)
-                Script.ControlRectangle = rec1
+                item.ControlRectangle = rec1
                 If (rec1.Y <= rec.Bottom AndAlso rec1.Y >= rec.Y) OrElse (rec1.Bottom >= rec.Y AndAlso rec1.Bottom <= rec.Bottom) Then
-                    DrawItem(g, rec1, Script, Selected)
+                    DrawItem(g, rec1, item, Selected)
                 End If
                 startpoint = New Point(rec1.X, rec1.Bottom)
                 return_rec.Height = return_rec.Height + rec1.Height
@@ -522,24 +522,24 @@ Namespace DesignerSupport
             Dim startpoint As New Point(rec.Location.X, rec.Location.Y - zoom)
             Dim i As Integer, count As Integer = _items.Count
             For i = 0 To count - 1
-                Dim Script As ToolbarItem = _items.Item(i)
-                If Not Script.Enable Then
+                Dim item As ToolbarItem = _items.Item(i)
+                If Not item.Enable Then
                     Continue For
                 End If
                 If Not _selectedItem Is Nothing Then
-                    Selected = _selectedItem.Equals(Script)
+                    Selected = _selectedItem.Equals(item)
                 End If
-                If Script.LabelImageScale = ItemStyle.Scaled Then
-                    size1 = GetItemImageSize(Script)
+                If item.LabelImageScale = ItemStyle.Scaled Then
+                    size1 = GetItemImageSize(item)
                     size1 = New Size(CInt(Fix(size1.Width * ToolbarControl.ScaleFactor.Width)), CInt(Fix(size1.Height * ToolbarControl.ScaleFactor.Height)))
-                ElseIf Script.LabelImageScale = ItemStyle.Original Then
-                    size1 = GetItemImageSize(Script)
+                ElseIf item.LabelImageScale = ItemStyle.Original Then
+                    size1 = GetItemImageSize(item)
                 Else
-                    size1 = Script.LabelImageSize
+                    size1 = item.LabelImageSize
                     size1 = New Size(CInt(Fix(size1.Width * ToolbarControl.ScaleFactor.Width)), CInt(Fix(size1.Height * ToolbarControl.ScaleFactor.Height)))
                 End If
                 rec1 = New Rectangle(startpoint.X, startpoint.Y, size1.Width, size1.Height)
-                Script.ControlRectangle = rec1
+                item.ControlRectangle = rec1
                 startpoint = New Point(rec1.X, rec1.Bottom)
                 return_rec.Height = return_rec.Height + rec1.Height
             Next
@@ -555,16 +555,16 @@ Namespace DesignerSupport
             If offset < 0 Then
                 offset = 0
             End If
-            Dim ii As Integer, Script1 As ToolbarItem
+            Dim ii As Integer, alignedItem As ToolbarItem
             For ii = 0 To count - 1
-                Script1 = _items.Item(ii)
-                If Script1.Enable Then
-                    rec1 = LabelRecPlus(Script1.ControlRectangle, offset, rec)
-                    Script1.ControlRectangle = rec1
+                alignedItem = _items.Item(ii)
+                If alignedItem.Enable Then
+                    rec1 = LabelRecPlus(alignedItem.ControlRectangle, offset, rec)
+                    alignedItem.ControlRectangle = rec1
                     ' Items partly outside rec are still drawn as long as their top or bottom edge
                     ' lies within it.
                     If (rec1.Y <= rec.Bottom AndAlso rec1.Y >= rec.Y) OrElse (rec1.Bottom >= rec.Y AndAlso rec1.Bottom <= rec.Bottom) Then
-                        DrawItem(g, rec1, Script1, Selected)
+                        DrawItem(g, rec1, alignedItem, Selected)
                     End If
                 End If
             Next
