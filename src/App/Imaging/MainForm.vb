@@ -99,12 +99,12 @@ Partial Public Class MainForm
 
     Private Sub Charger_Dessin_Tools()
         Dim maresourcecateg As System.Resources.ResourceSet
-        Dim fomeParticulieres As SortedList(Of String, Drawing.Bitmap)
         Dim couleurs As SortedList(Of String, Drawing.Bitmap)
-        Dim nomcouleur As String
+        Dim epaisseurs As SortedList(Of String, Drawing.Bitmap)
+        Dim nomressource As String
         Dim datakey As System.Collections.DictionaryEntry
         Dim maFormeCouleur As ToolbarItem
-        Dim hauteutFormeEpaisseur As ToolbarItem
+        Dim maFormeEpaisseur As ToolbarItem
 
         Me.ToolbarControlCouleur.ButtonCol.Clear()
         Me.ToolbarControlEpaisseur.ButtonCol.Clear()
@@ -128,23 +128,23 @@ Partial Public Class MainForm
         End If
         ' The last two arguments load the set if needed and fall back to parent cultures.
         maresourcecateg = App.Images.ImageResources.ResourceManager.GetResourceSet(Globalization.CultureInfo.CurrentUICulture, True, True)
-        fomeParticulieres = New SortedList(Of String, Drawing.Bitmap)
         couleurs = New SortedList(Of String, Drawing.Bitmap)
+        epaisseurs = New SortedList(Of String, Drawing.Bitmap)
 
         ' With Option Compare Text in force, the Like patterns below ignore case.
         For Each datakey In maresourcecateg
 
-            nomcouleur = datakey.Key
+            nomressource = datakey.Key
             If Me._scaleLevel > 1 Then
-                If nomcouleur Like "form_*" Then
+                If nomressource Like "form_*" Then
                     ' SortedList.Add throws on a duplicate key, so two resources that reduce to
                     ' the same name stop the loading.
-                    fomeParticulieres.Add(nomcouleur.Substring(4), datakey.Value)
-                ElseIf nomcouleur Like "bchg_*" Then
-                    couleurs.Add(nomcouleur.Substring(4), datakey.Value)
+                    couleurs.Add(nomressource.Substring(4), datakey.Value)
+                ElseIf nomressource Like "bchg_*" Then
+                    epaisseurs.Add(nomressource.Substring(4), datakey.Value)
                 Else
 
-                    Select Case nomcouleur
+                    Select Case nomressource
 
                         Case "Toolbar_Principal_Icon_Gomme"
                             ' Positions 3 to 8 are the stamp, undo, redo, clear and page buttons
@@ -195,10 +195,10 @@ Partial Public Class MainForm
             Else
                         ' At scale level 1 only the two item lists are built, and the bar images
                         ' from the designer are kept.
-                        If nomcouleur Like "Frm_*" Then
-                            fomeParticulieres.Add(nomcouleur.Substring(5), datakey.Value)
-                        ElseIf nomcouleur Like "buu_*" Then
-                            couleurs.Add(nomcouleur.Substring(5), datakey.Value)
+                        If nomressource Like "Frm_*" Then
+                            couleurs.Add(nomressource.Substring(5), datakey.Value)
+                        ElseIf nomressource Like "buu_*" Then
+                            epaisseurs.Add(nomressource.Substring(5), datakey.Value)
                         End If
 
 
@@ -208,7 +208,7 @@ Partial Public Class MainForm
 
         ' The lists are sorted by key, so key order sets the button order and the default indexes
         ' used below.
-        For Each element As KeyValuePair(Of String, Drawing.Bitmap) In fomeParticulieres
+        For Each element As KeyValuePair(Of String, Drawing.Bitmap) In couleurs
             maFormeCouleur = New ToolbarItem
             maFormeCouleur.involeBoutonFixe = True
             maFormeCouleur.BackColor = System.Drawing.Color.Black
@@ -227,18 +227,18 @@ Partial Public Class MainForm
             Me.ToolbarControlCouleur.ButtonCol.Add(maFormeCouleur)
         Next
 
-        For Each element As KeyValuePair(Of String, Drawing.Bitmap) In couleurs
-            hauteutFormeEpaisseur = New ToolbarItem
-            hauteutFormeEpaisseur.involeBoutonFixe = True
-            hauteutFormeEpaisseur.BackColor = System.Drawing.Color.Black
-            hauteutFormeEpaisseur.MemberType = ItemStyle.Image
-            hauteutFormeEpaisseur.ForeColor = System.Drawing.Color.Gray
-            hauteutFormeEpaisseur.BackgroundColor = System.Drawing.Color.White
-            hauteutFormeEpaisseur.m_Img_Up = element.Value
-            hauteutFormeEpaisseur.Text = element.Key
+        For Each element As KeyValuePair(Of String, Drawing.Bitmap) In epaisseurs
+            maFormeEpaisseur = New ToolbarItem
+            maFormeEpaisseur.involeBoutonFixe = True
+            maFormeEpaisseur.BackColor = System.Drawing.Color.Black
+            maFormeEpaisseur.MemberType = ItemStyle.Image
+            maFormeEpaisseur.ForeColor = System.Drawing.Color.Gray
+            maFormeEpaisseur.BackgroundColor = System.Drawing.Color.White
+            maFormeEpaisseur.m_Img_Up = element.Value
+            maFormeEpaisseur.Text = element.Key
             ' Everything from character 9 on must be a whole number, or the conversion throws.
-            hauteutFormeEpaisseur.Valeur_logique = CType(hauteutFormeEpaisseur.Text.Substring(9), Integer)
-            Me.ToolbarControlEpaisseur.ButtonCol.Add(hauteutFormeEpaisseur)
+            maFormeEpaisseur.Valeur_logique = CType(maFormeEpaisseur.Text.Substring(9), Integer)
+            Me.ToolbarControlEpaisseur.ButtonCol.Add(maFormeEpaisseur)
         Next
         REM       lancement de la procedure de selection par defaut
         Me.ToolbarControlOutil.SelectedIndex = 0
