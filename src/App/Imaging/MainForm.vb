@@ -148,7 +148,7 @@ Partial Public Class MainForm
 
                         Case "Toolbar_Principal_Icon_Gomme"
                             ' Positions 3 to 8 are the stamp, undo, redo, clear and page buttons
-                            ' acted on in ToolbarControl1_GotFocus.
+                            ' acted on in Change_Principal.
                             Me.ToolbarControlPrincipal.ButtonCol.Item(3).m_Img_Up = datakey.Value
                         Case "Toolbar_Principal_Icon_Efface"
                             Me.ToolbarControlPrincipal.ButtonCol.Item(4).m_Img_Up = datakey.Value
@@ -301,7 +301,7 @@ Partial Public Class MainForm
         Me.ToolbarControlDessin.SelectedIndex = -1
 
     End Sub
-    Private Sub Form1_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.GotFocus
+    Private Sub MainForm_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.GotFocus
         ' Asks for all hardware keys while the form has focus.
         AllKeys(True)
     End Sub
@@ -309,7 +309,7 @@ Partial Public Class MainForm
     ''' <summary>
     ''' Reads ini.xml, takes the scale from the screen, opens page 1 and fills the bars.
     ''' </summary>
-    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub MainForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         TranslationTable.LoadTranslations()
         If Not TranslationTable.Translations("Lancement") = "Manuel" Then
             EnterFullScreen(Me)
@@ -329,7 +329,7 @@ Partial Public Class MainForm
         Me.Charger_Dic_Images()
     End Sub
 
-    Private Sub Form1_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.LostFocus
+    Private Sub MainForm_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.LostFocus
         ' Unless the launch setting is "Manuel", full screen is taken again whenever focus is
         ' lost.
         If Not TranslationTable.Translations("Lancement") = "Manuel" Then
@@ -339,18 +339,18 @@ Partial Public Class MainForm
         AnimationPerso()
 
     End Sub
-    Private Sub Form1_LostFocusback(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub MainForm_LostFocusback(ByVal sender As Object, ByVal e As System.EventArgs)
         AllKeys(False)
 
     End Sub
 
-    Private Sub Form1_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
+    Private Sub MainForm_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
         ' Resize can fire before the bars exist, so the call is skipped until they do.
         If Not Me.ToolbarControlOutil Is Nothing Then Me.Fermeture_Menu_Biais()
 
     End Sub
 
-    Private Sub Form1_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+    Private Sub MainForm_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         ' A failure here is shown in a message box, and the form still closes.
         Try
             TranslationTable.SaveTranslations()
@@ -365,7 +365,7 @@ Partial Public Class MainForm
             MsgBox(ex.Message, MsgBoxStyle.Critical)
         End Try
     End Sub
-    Private Sub _1FORM_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+    Private Sub MainForm_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
 
         Try
 
@@ -414,7 +414,7 @@ Partial Public Class MainForm
         e.Handled = True
     End Sub
 
-    Private Sub ToolbarControl1_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolbarControlPrincipal.SelectedIndexChanged
+    Private Sub Change_Principal(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolbarControlPrincipal.SelectedIndexChanged
         Dim button As ToolbarItem
         Try
             ' Other handlers set the index to -1 to clear the bar, and that value is ignored here.
@@ -600,10 +600,10 @@ Partial Public Class MainForm
     ''' <summary>
     ''' The two flags enable the undo button (4) and the redo button (5).
     ''' </summary>
-    Private Sub miseAjourBarreOption(ByVal ramasse_miette As Boolean, ByVal Snap As Boolean) Handles DessinPrincipal.HistoryChanged
+    Private Sub miseAjourBarreOption(ByVal peutAnnuler As Boolean, ByVal peutRetablir As Boolean) Handles DessinPrincipal.HistoryChanged
         Me.ToolbarControlPrincipal.SelectedIndex = -1
-        Me.ToolbarControlPrincipal.ButtonCol.Item(4).Enabled = ramasse_miette
-        Me.ToolbarControlPrincipal.ButtonCol.Item(5).Enabled = Snap
+        Me.ToolbarControlPrincipal.ButtonCol.Item(4).Enabled = peutAnnuler
+        Me.ToolbarControlPrincipal.ButtonCol.Item(5).Enabled = peutRetablir
 
     End Sub
     ''' <summary>
