@@ -30,7 +30,7 @@ Namespace Tests
         End Sub
 
         Private Function Page() As Integer
-            Return CInt(GetType(MainForm).GetField("m_sCurrentNumeroPhoto", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(_form))
+            Return CInt(GetType(MainForm).GetField("m_nCurrentNumeroPhoto", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(_form))
         End Function
 
         Private Shared Function PageFile(ByVal n As Integer) As String

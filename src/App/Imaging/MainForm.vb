@@ -86,9 +86,9 @@ Partial Public Class MainForm
     Private m_sCurrentPhoto As String
     Private ReadOnly Property NomFichierImage() As String
         Get
-            ' The name depends on m_sCurrentNumeroPhoto, so it points to a different file as soon
+            ' The name depends on m_nCurrentNumeroPhoto, so it points to a different file as soon
             ' as that number changes.
-            Return m_sRepertoirePhoto & m_sCurrentNumeroPhoto.ToString(ProcessMemoryHelper.ReadEncodedString(4460)) & ProcessMemoryHelper.ReadEncodedString(4468)
+            Return m_sRepertoirePhoto & m_nCurrentNumeroPhoto.ToString(ProcessMemoryHelper.ReadEncodedString(4460)) & ProcessMemoryHelper.ReadEncodedString(4468)
         End Get
 
     End Property
@@ -322,9 +322,9 @@ Partial Public Class MainForm
         Me.m_sRepertoirePhoto = Path.Combine(Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location), "Pages") & Path.DirectorySeparatorChar
         Directory.CreateDirectory(Me.m_sRepertoirePhoto)
         Me.m_nMaxPhoto = 10
-        Me.m_sCurrentNumeroPhoto = 1
+        Me.m_nCurrentNumeroPhoto = 1
         ' A bar slides in from its own height in about four ticks.
-        Me.saucehauteur = Math.Max(1, ecran.Height \ 4)
+        Me.pasDefilement = Math.Max(1, ecran.Height \ 4)
         Me.Charger_Dessin_Tools()
         Me.Charger_Dic_Images()
     End Sub
@@ -458,13 +458,13 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private m_sCurrentNumeroPhoto As Integer
+    Private m_nCurrentNumeroPhoto As Integer
     Private m_nMaxPhoto As Integer
     Private Sub UpImage()
 
         ' Moving up wraps from page 1 to the last page. With 10 pages, 1 goes to 10.
-        If (Me.m_sCurrentNumeroPhoto > 1) Then
-            Me.NavigationNumeroImage(Me.m_sCurrentNumeroPhoto - 1)
+        If (Me.m_nCurrentNumeroPhoto > 1) Then
+            Me.NavigationNumeroImage(Me.m_nCurrentNumeroPhoto - 1)
         Else
 
             Me.NavigationNumeroImage(Me.m_nMaxPhoto)
@@ -474,8 +474,8 @@ Partial Public Class MainForm
     Private Sub downImage()
 
         ' Moving down wraps from the last page to page 1. With 10 pages, 10 goes to 1.
-        If (Me.m_sCurrentNumeroPhoto < Me.m_nMaxPhoto) Then
-            Me.NavigationNumeroImage(Me.m_sCurrentNumeroPhoto + 1)
+        If (Me.m_nCurrentNumeroPhoto < Me.m_nMaxPhoto) Then
+            Me.NavigationNumeroImage(Me.m_nCurrentNumeroPhoto + 1)
         Else
 
             Me.NavigationNumeroImage(1)
@@ -490,9 +490,9 @@ Partial Public Class MainForm
             ' under the new page's file name.
             Me.DessinPrincipal.SaveImage(Me.NomFichierImage)
 
-            Me.m_sCurrentNumeroPhoto = numeroimage
+            Me.m_nCurrentNumeroPhoto = numeroimage
             ' This Text is the page number drawn on the canvas. The fade animation clears it.
-            DessinPrincipal.Text = Me.m_sCurrentNumeroPhoto.ToString
+            DessinPrincipal.Text = Me.m_nCurrentNumeroPhoto.ToString
             Me.DessinPrincipal.OpenImage(Me.NomFichierImage)
 
             Me.debutAnimation()
@@ -521,7 +521,7 @@ Partial Public Class MainForm
         mymenu.Height = Me.Height - Me.ToolbarControlPrincipal.Height
 
         mymenu.Visible = True
-        Me.saucegestion(mymenu)
+        Me.debutDefilement(mymenu)
     End Sub
     Private Sub Fermeture_Menu_Biais()
         Me.ToolbarControlOutil.Visible = False
@@ -530,7 +530,7 @@ Partial Public Class MainForm
         Me.ToolbarControlDessin.Visible = False
 
         ' Ending the running animation also re-enables the form if a slide was under way.
-        Me.saucefinAnimation()
+        Me.finAnimation()
     End Sub
     Private Sub Change_Outil(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolbarControlOutil.SelectedIndexChanged
         If Me.ToolbarControlOutil.SelectedIndex < 0 Then Exit Sub
@@ -636,7 +636,7 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub debutAnimation()
         ' Stops any slide first, so the form is enabled again and the bar sits at the top.
-        Me.saucefinAnimation()
+        Me.finAnimation()
         Me.pointeurTimer = 0
         Me.modeTimer = AnimationState.CLIGNOTEMENTACTION
         Me.DessinPrincipal.ForeColor = Color.Black
@@ -652,19 +652,19 @@ Partial Public Class MainForm
         CLIGNOTEMENTACTION = 1
         DEFILEMENTACTION = 2
     End Enum
-    Private boutonActif As ToolbarControl
-    Private saucehauteur As Int32
+    Private barreActive As ToolbarControl
+    Private pasDefilement As Int32
     ''' <summary>
-    ''' Slides the bar up from its own height by saucehauteur each tick until Top reaches 0.
+    ''' Slides the bar up from its own height by pasDefilement each tick until Top reaches 0.
     ''' </summary>
-    Private Sub saucegestion(ByVal monmenu As ToolbarControl)
-        Me.saucefinAnimation()
+    Private Sub debutDefilement(ByVal monmenu As ToolbarControl)
+        Me.finAnimation()
 
-        Me.boutonActif = monmenu
+        Me.barreActive = monmenu
         Me.modeTimer = AnimationState.DEFILEMENTACTION
-        Me.pointeurTimer = Me.boutonActif.Height
-        Me.boutonActif.Top = Me.pointeurTimer
-        ' Input is blocked during the slide. Only saucedefilementfin enables the form again, so
+        Me.pointeurTimer = Me.barreActive.Height
+        Me.barreActive.Top = Me.pointeurTimer
+        ' Input is blocked during the slide. Only defilementfin enables the form again, so
         ' every way out of a slide must go through it.
         Me.Enabled = False
         Me.TimerPrincipal.Enabled = True
@@ -673,12 +673,12 @@ Partial Public Class MainForm
     ''' <summary>
     ''' In INACTION mode this does nothing.
     ''' </summary>
-    Private Sub saucefinAnimation()
+    Private Sub finAnimation()
         Select Case Me.modeTimer
             Case AnimationState.CLIGNOTEMENTACTION
                 Me.clignotementfin()
             Case AnimationState.DEFILEMENTACTION
-                Me.saucedefilementfin()
+                Me.defilementfin()
         End Select
     End Sub
     Private Sub clignotementfin()
@@ -687,10 +687,10 @@ Partial Public Class MainForm
         Me.DessinPrincipal.Text = Nothing
     End Sub
 
-    Private Sub saucedefilementfin()
+    Private Sub defilementfin()
         Me.TimerPrincipal.Enabled = False
 
-        Me.boutonActif.Top = 0
+        Me.barreActive.Top = 0
 
         Me.Enabled = True
         Me.modeTimer = AnimationState.INACTION
@@ -711,16 +711,16 @@ Partial Public Class MainForm
                 End If
                 Me.DessinPrincipal.Invalidate()
             Case AnimationState.DEFILEMENTACTION
-                Me.pointeurTimer = Me.pointeurTimer - Me.saucehauteur
+                Me.pointeurTimer = Me.pointeurTimer - Me.pasDefilement
                 ' Once the bar passes 0 it is set to exactly 0, not left at a negative value.
                 If (Me.pointeurTimer <= 0) Then
-                    Me.saucedefilementfin()
+                    Me.defilementfin()
                 Else
 
-                    Me.boutonActif.Top = Me.pointeurTimer
+                    Me.barreActive.Top = Me.pointeurTimer
                 End If
 
-                Me.boutonActif.Invalidate()
+                Me.barreActive.Invalidate()
         End Select
     End Sub
 #End Region
