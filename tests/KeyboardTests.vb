@@ -80,7 +80,7 @@ Namespace Tests
             Ui.Press(kb, 10, 10)
             Ui.Release(kb, 200, 10)
             Assert.Equal({"pressing a", "pressed a", "pressing a"}, events)
-            Assert.False(a.IsSuspended)
+            Assert.False(a.IsPressed)
 
             Ui.Press(kb, 70, 10)
             Assert.Throws(Of TargetInvocationException)(Sub() Ui.Release(kb, 70, 10))
@@ -114,7 +114,7 @@ Namespace Tests
                 page.Keys.AddKey(key)
                 Dim paints As Integer = 0
                 AddHandler kb.Paint, Sub(s, e) paints += 1
-                key.SetIsSuspended(True)
+                key.SetIsPressed(True)
                 Assert.Equal(1, paints)
             End Using
         End Sub

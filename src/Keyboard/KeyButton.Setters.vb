@@ -27,8 +27,8 @@ Namespace Keyboard
         ''' <summary>
         ''' Marks the key pressed or released and has its keyboard redraw it.
         ''' </summary>
-        Friend Sub SetIsSuspended(ByVal value As Boolean)
-            IsSuspended = value
+        Friend Sub SetIsPressed(ByVal value As Boolean)
+            IsPressed = value
             RequestKeyRefresh()
         End Sub
 

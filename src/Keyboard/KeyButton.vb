@@ -16,7 +16,7 @@ Namespace Keyboard
     ''' </summary>
     Friend Shared _scaleFactor As SizeF = New SizeF(1, 1)
 #End Region
-#Region "SemplePad"
+#Region "Key properties"
     'KEY PROPERTIES
     Private m_oGradient As KeyColorScheme
     Public Property Gradient() As KeyColorScheme
@@ -61,25 +61,25 @@ Namespace Keyboard
         Return True
     End Function
 
-    Private m_oOutputType As KeyValueMode
+    Private m_eValueMode As KeyValueMode
     Public Property ValueMode() As KeyValueMode
         Get
-            Return m_oOutputType
+            Return m_eValueMode
         End Get
         Set(ByVal Value As KeyValueMode)
-            m_oOutputType = Value
+            m_eValueMode = Value
         End Set
     End Property
 
     'KEY DATA
-    Private m_bDataValid As Boolean
-    Friend Property IsSuspended() As Boolean
+    Private m_bIsPressed As Boolean
+    Friend Property IsPressed() As Boolean
         Get
-            Return m_bDataValid
+            Return m_bIsPressed
         End Get
         Set(ByVal Value As Boolean)
-            If m_bDataValid <> Value Then
-                m_bDataValid = Value
+            If m_bIsPressed <> Value Then
+                m_bIsPressed = Value
             End If
         End Set
     End Property
@@ -96,13 +96,13 @@ Namespace Keyboard
 
 #Region "Language"
 
-    Private m_strCurrentLanguage As String
+    Private m_strCaption As String
     Public Property Caption() As String
         Get
-            Return m_strCurrentLanguage
+            Return m_strCaption
         End Get
         Set(ByVal Value As String)
-            m_strCurrentLanguage = Value
+            m_strCaption = Value
         End Set
     End Property
 
@@ -631,15 +631,15 @@ Friend Class ValueDeserializer
         flSize = Convert.ToSingle(strSize.Substring(0, nTokIndex).Trim(), CultureInfo.InvariantCulture)
 
         Dim oFontStyle As FontStyle = FontStyle.Regular
-        Dim arXXX() As String
+        Dim arStyles() As String
         ' The prefix check is case-sensitive, and any other style text is ignored, leaving
         ' Regular.
         If strStyle.Length > 0 AndAlso strStyle.StartsWith("Font Style") Then
             nTokIndex = strStyle.IndexOf("="c, 5)
             If nTokIndex > 0 Then
                 strStyle = strStyle.Substring(nTokIndex + 1)
-                arXXX = strStyle.Split(","c)
-                For Each str As String In arXXX
+                arStyles = strStyle.Split(","c)
+                For Each str As String In arStyles
                     Dim val As [Enum] = ParseEnum(GetType(FontStyle), str)
                     oFontStyle = CType(oFontStyle Or CType(val, FontStyle), FontStyle)
                 Next str

@@ -370,7 +370,7 @@ Public Class KeyPad : Implements IDisposable
 
         Dim textColor As Color
 
-        textColor = If(ctmKey.IsSuspended = True, ctmKey.SelectedForeColor, ctmKey.ForeColor)
+        textColor = If(ctmKey.IsPressed = True, ctmKey.SelectedForeColor, ctmKey.ForeColor)
 
         Dim r2 As Rectangle = ctmKey.Bounds
         r2.Inflate(-1, -1)
@@ -390,7 +390,7 @@ Public Class KeyPad : Implements IDisposable
 
             ' Swapping the two colours inverts the gradient for a pressed key. g2 is built fresh
             ' for each call from Color values, so the key's own Gradient keeps its colours.
-            If ctmKey.IsSuspended Then
+            If ctmKey.IsPressed Then
                 tempColor = g2.GetPrimaryColor()
                 g2.SetPrimaryColor(g2.GetSecondaryColor())
                 g2.SetSecondaryColor(tempColor)
@@ -453,8 +453,8 @@ Public Class KeyPad : Implements IDisposable
         Dim textColor As Color
         Dim fillColor As Color
 
-        textColor = If(ctmKey.IsSuspended = True, ctmKey.SelectedForeColor, ctmKey.ForeColor)
-        fillColor = If(ctmKey.IsSuspended = True, ctmKey.SelectedBackColor, ctmKey.BackColor)
+        textColor = If(ctmKey.IsPressed = True, ctmKey.SelectedForeColor, ctmKey.ForeColor)
+        fillColor = If(ctmKey.IsPressed = True, ctmKey.SelectedBackColor, ctmKey.BackColor)
 
         Dim r2 As Rectangle = ctmKey.Bounds
         r2.Inflate(-1, -1)
@@ -657,7 +657,7 @@ Public Class KeyPad : Implements IDisposable
 
                     ' In picture mode only pressed keys get a patch of PressedImage. The rest show
                     ' NormalImage.
-                    If k.IsSuspended Then
+                    If k.IsPressed Then
 
                         Dim x, y, keyWidth, keyHeight As Integer
 
@@ -746,7 +746,7 @@ Public Class KeyPad : Implements IDisposable
 
             Dim rd As RectangleF = k.Bounds
 
-            If k.IsSuspended Then
+            If k.IsPressed Then
 
                 ' TextOffset shifts the labels of pressed keys only. Picture mode always uses
                 ' ForeColor, never SelectedForeColor.
@@ -832,8 +832,8 @@ Public Class KeyPad : Implements IDisposable
         Dim textColor As Color
         Dim fillColor As Color
 
-        textColor = If(ctmKey.IsSuspended = True, ctmKey.SelectedForeColor, ctmKey.ForeColor)
-        fillColor = If(ctmKey.IsSuspended = True, ctmKey.SelectedBackColor, ctmKey.BackColor)
+        textColor = If(ctmKey.IsPressed = True, ctmKey.SelectedForeColor, ctmKey.ForeColor)
+        fillColor = If(ctmKey.IsPressed = True, ctmKey.SelectedBackColor, ctmKey.BackColor)
 
         Using bsh As New SolidBrush(fillColor)
 
@@ -985,7 +985,7 @@ Public Class KeyPad : Implements IDisposable
 
             If Not k Is Nothing Then
                 If k.Bounds.Contains(location) Then
-                    k.SetIsSuspended(True)
+                    k.SetIsPressed(True)
                     Return k
                 End If
             End If
@@ -1014,9 +1014,9 @@ Public Class KeyPad : Implements IDisposable
 
             k = Me._keyList.Item(i)
 
-            If Not k Is Nothing AndAlso k.IsSuspended = True Then
+            If Not k Is Nothing AndAlso k.IsPressed = True Then
 
-                k.SetIsSuspended(False)
+                k.SetIsPressed(False)
 
                 If k.Bounds.Contains(location) Then
                     Return k
