@@ -161,22 +161,22 @@ Public Class KeyPad : Implements IDisposable
     End Function
 
     ''' <summary>
-    ''' Gets the scaled width of the key pad, or sets its width factor.
+    ''' Gets the scaled width of the key pad, or sets its unscaled width.
     ''' </summary>
     Public Property Width() As Integer
         Get
             Dim w As Integer
-            ' The pad stores a size factor and reports it scaled, truncated: 240 at a scale of
+            ' The pad stores an unscaled width and reports it scaled, truncated: 240 at a scale of
             ' 1.25 reads as 300. A value that is set is therefore read back unchanged only at
             ' scale 1.
-            w = CInt(Fix(Me._sizePercentX * KeyButton._scaleFactor.Width))
+            w = CInt(Fix(Me._width * KeyButton._scaleFactor.Width))
             Return w
         End Get
         Set(ByVal Value As Integer)
 
-            ' ResizeRequired is raised only when the factor changes.
-            If Me._sizePercentX <> Value Then
-                Me._sizePercentX = Value
+            ' ResizeRequired is raised only when the stored width changes.
+            If Me._width <> Value Then
+                Me._width = Value
 
                 Me.OnResizeRequired()
             End If
@@ -191,18 +191,18 @@ Public Class KeyPad : Implements IDisposable
     End Function
 
     ''' <summary>
-    ''' Gets the scaled height of the key pad, or sets its height factor.
+    ''' Gets the scaled height of the key pad, or sets its unscaled height.
     ''' </summary>
     Public Property Height() As Integer
         Get
             Dim h As Integer
-            h = CInt(Fix(Me._sizePercentY * KeyButton._scaleFactor.Height))
+            h = CInt(Fix(Me._height * KeyButton._scaleFactor.Height))
             Return h
         End Get
         Set(ByVal Value As Integer)
 
-            If Me._sizePercentY <> Value Then
-                Me._sizePercentY = Value
+            If Me._height <> Value Then
+                Me._height = Value
 
                 Me.OnResizeRequired()
             End If
@@ -671,7 +671,7 @@ Public Class KeyPad : Implements IDisposable
                         ' old size.
                         If Me._pictureAboveSkinNoKey Is Nothing Then
 
-                            Me._pictureAboveSkinNoKey = CreatePictureAjustedBy(Me._pictureAboveSkin, r)
+                            Me._pictureAboveSkinNoKey = CreatePictureAdjustedTo(Me._pictureAboveSkin, r)
 
                         End If
 
@@ -694,14 +694,14 @@ Public Class KeyPad : Implements IDisposable
 
     End Sub
 
-    Private Function CreatePictureAjustedBy(ByVal pic As Bitmap, ByVal r As Rectangle) As Bitmap
+    Private Function CreatePictureAdjustedTo(ByVal pic As Bitmap, ByVal r As Rectangle) As Bitmap
 
         Dim newPicture As Bitmap
         Dim g As Graphics = Nothing
 
         If KeyPad.UseImageAttributes Then
 
-            ' Ajust picture by stretch
+            ' Adjust the picture by stretching it
             newPicture = New Bitmap(r.Width, r.Height)
             g = Graphics.FromImage(newPicture)
 
@@ -1056,10 +1056,10 @@ Public Class KeyPad : Implements IDisposable
     Friend Shared ShowGrid As Boolean
     Private _name As String
     ''' <summary>
-    ''' These are default factors, scaled by KeyButton._scaleFactor when read.
+    ''' The unscaled default size, scaled by KeyButton._scaleFactor when read.
     ''' </summary>
-    Private _sizePercentX As Integer = 240
-    Private _sizePercentY As Integer = 100
+    Private _width As Integer = 240
+    Private _height As Integer = 100
     Private _pictureOnSkin As Bitmap
     Private _pictureAboveSkin As Bitmap
     Private _pictureAboveSkinNoKey As Bitmap
