@@ -94,7 +94,7 @@ Namespace Keyboard
 			page.Paint(g, cliprect)
 		End Sub
 
-		Friend Function HitTestCurrent(ByVal e As System.Windows.Forms.MouseEventArgs) As KeyButton
+		Friend Function PressKeyAtCurrent(ByVal e As System.Windows.Forms.MouseEventArgs) As KeyButton
 			' Unlike DrawCurrentPage there is no range check here, so currentIndex must be valid
 			' or the list indexer throws.
 			Dim page As KeyPad = TryCast(List(currentIndex), KeyPad)
@@ -104,7 +104,7 @@ Namespace Keyboard
 			Return page.PressKeyAt(e)
 		End Function
 
-		Friend Function HitTestCurrentAlternate(ByVal e As System.Windows.Forms.MouseEventArgs) As KeyButton
+		Friend Function ReleaseKeyAtCurrent(ByVal e As System.Windows.Forms.MouseEventArgs) As KeyButton
 			Dim page As KeyPad = TryCast(List(currentIndex), KeyPad)
 			If page Is Nothing Then
 				Return Nothing
@@ -195,7 +195,6 @@ Namespace Keyboard
 		End Function
 	End Class
 
-#Region "Skeleton resources"
 	Partial Friend Class KeyFlagTable
 		Friend Shared _keyFlagValues As UInteger() = {46UI}
 
@@ -215,5 +214,4 @@ Namespace Keyboard
 			Next
 		End Sub
 	End Class
-#End Region
 End Namespace

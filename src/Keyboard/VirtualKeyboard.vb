@@ -425,14 +425,14 @@ Namespace Keyboard
         ''' </summary>
         Protected Overrides Sub OnMouseDown(ByVal e As System.Windows.Forms.MouseEventArgs)
             _focusWindow = GetFocusWindow()
-            Dim button As KeyButton = _layouts.HitTestCurrent(e)
+            Dim button As KeyButton = _layouts.PressKeyAtCurrent(e)
             Me.Refresh()
             HandleKeyDown(button)
             MyBase.OnMouseDown(e)
         End Sub
 
         Protected Overrides Sub OnMouseUp(ByVal e As System.Windows.Forms.MouseEventArgs)
-            Dim button As KeyButton = _layouts.HitTestCurrentAlternate(e)
+            Dim button As KeyButton = _layouts.ReleaseKeyAtCurrent(e)
             Me.Refresh()
             HandleKeyUp(button)
             MyBase.OnMouseUp(e)
