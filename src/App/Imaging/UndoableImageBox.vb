@@ -173,9 +173,9 @@ Namespace App.Imaging
         End Sub
 
         ''' <summary>
-        ''' Disposes and removes every entry, not only the redo ones.
+        ''' Disposes and removes every entry, the current one and those to undo and redo.
         ''' </summary>
-        Private Sub FreeHistoriqueFuture()
+        Private Sub FreeHistorique()
             While Not HistoriqueList.Count = 0
                 HistoriqueList.First.Value.Dispose()
                 HistoriqueList.RemoveFirst()
@@ -205,7 +205,7 @@ Namespace App.Imaging
         ''' without error.
         ''' </summary>
         Public Sub OpenImage(fileName As String)
-            FreeHistoriqueFuture()
+            FreeHistorique()
             HistoriqueCourant = HistoriqueList.AddFirst(New Bitmap(Me.Width, Me.Height))
             Using g As Graphics = Graphics.FromImage(HistoriqueCourant.Value)
                 g.Clear(Me.Fond)
@@ -349,14 +349,14 @@ Namespace App.Imaging
             If Me.Width = 0 OrElse Me.Height = 0 Then Return
             Try
                 If HistoriqueCourant Is Nothing Then
-                    FreeHistoriqueFuture()
+                    FreeHistorique()
 
                     HistoriqueCourant = HistoriqueList.AddFirst(New Bitmap(Me.Width, Me.Height))
                     Using g As Graphics = Graphics.FromImage(HistoriqueCourant.Value)
                         g.Clear(Me.Fond)
                     End Using
                 Else
-                    ' The old bitmap must be copied before FreeHistoriqueFuture disposes it.
+                    ' The old bitmap must be copied before FreeHistorique disposes it.
                     Dim OldBitmap As Bitmap = HistoriqueCourant.Value
                     Dim NewBitmap As New Bitmap(Me.Width, Me.Height)
                     Using g As Graphics = Graphics.FromImage(NewBitmap)
@@ -364,7 +364,7 @@ Namespace App.Imaging
                         g.DrawImage(OldBitmap, 0, 0)
                     End Using
 
-                    FreeHistoriqueFuture()
+                    FreeHistorique()
 
                     HistoriqueCourant = HistoriqueList.AddFirst(NewBitmap)
                 End If
