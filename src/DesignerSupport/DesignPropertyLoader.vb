@@ -252,7 +252,7 @@ Namespace DesignerSupport
 		Private my_ServiceProvider As System.ComponentModel.ISite
 		Private my_ImageListCollection As Hashtable
 
-		Public FontCreatedCallback As ScaleFactors.FontCreatedHandlerAlt
+		Public FontCreatedCallback As ItemHost.FontCreatedHandler
 
 		''' <summary>
 		''' Convert string("Red", "Coral" or "ffd0a530" for transparent coral) to Color.
@@ -402,13 +402,13 @@ Namespace DesignerSupport
 			End If
 		End Sub ' SetPropertyValue
 
-		Public Sub New(ByVal site As System.ComponentModel.ISite, ByVal fontCreated As ScaleFactors.FontCreatedHandlerAlt)
+		Public Sub New(ByVal site As System.ComponentModel.ISite, ByVal fontCreated As ItemHost.FontCreatedHandler)
 			my_ImageListCollection = New Hashtable()
 			my_ServiceProvider = site
 			FontCreatedCallback = fontCreated
 		End Sub
 
-		Public Sub New(ByVal fontCreated As ScaleFactors.FontCreatedHandlerAlt)
+		Public Sub New(ByVal fontCreated As ItemHost.FontCreatedHandler)
 			my_ImageListCollection = New Hashtable()
 			FontCreatedCallback = fontCreated
 		End Sub

@@ -72,8 +72,4 @@ Namespace DesignerSupport
         End Sub
     End Class
 
-    Public Class ScaleFactors
-        Public Delegate Sub FontCreatedHandlerAlt(ByVal sender As Object, ByVal e As Object)
-    End Class
-
 End Namespace
