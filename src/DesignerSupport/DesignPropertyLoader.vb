@@ -615,9 +615,7 @@ Namespace DesignerSupport
 		End Function
 
 		Public Function CopyPixels(ByVal hDestDC As IntPtr, ByVal nWidth As Integer, ByVal nHeight As Integer, ByVal hSrcDC As IntPtr) As Integer
-			' &HCC0020 is the SRCCOPY raster operation. It is unsigned here because dwRop is
-			' UInt32.
-			Return BitBlt(hDestDC, 0, 0, nWidth, nHeight, hSrcDC, 0, 0, &HCC0020UI)
+			Return BitBlt(hDestDC, 0, 0, nWidth, nHeight, hSrcDC, 0, 0, SRCCOPY)
 		End Function 'CopyPixels
 
 		''' <summary>

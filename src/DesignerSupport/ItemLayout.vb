@@ -316,7 +316,7 @@ Namespace DesignerSupport
                     X = CInt(Fix(rec.Width - sizet.Width)) \ 2
                     Return
                 Case ToolbarMode.BottomRight
-                    Y = CInt(Fix(rec.Height - sizet.Height)) - 2
+                    Y = CInt(Fix(rec.Height - sizet.Height)) - _verticalborder
                     X = CInt(Fix(rec.Width - sizet.Width)) - _border
                     Return
             End Select

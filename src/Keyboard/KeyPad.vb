@@ -615,7 +615,7 @@ Public Class KeyPad : Implements IDisposable
                 y = CInt(Fix(areaSize.Height - textSize.Height)) - marginY
                 x = CInt(Fix(areaSize.Width - textSize.Width)) \ 2
             Case ButtonShape.BottomRight
-                y = CInt(Fix(areaSize.Height - textSize.Height)) - 2
+                y = CInt(Fix(areaSize.Height - textSize.Height)) - marginY
                 x = CInt(Fix(areaSize.Width - textSize.Width)) - marginX
             ' Unknown alignments centre the text.
             Case Else

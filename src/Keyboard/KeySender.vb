@@ -340,8 +340,8 @@ Namespace Keyboard
         Public Shared Sub SendCopy()
             Try
                 keybd_event(VkControl, 0, KeyDownFlag, 0)
-                keybd_event(67, 0, KeyDownFlag, 0)
-                keybd_event(67, 0, KeyUpFlag, 0)
+                keybd_event(Keys.C, 0, KeyDownFlag, 0)
+                keybd_event(Keys.C, 0, KeyUpFlag, 0)
                 keybd_event(VkControl, 0, KeyUpFlag, 0)
             Catch
                 Throw New ArgumentException(ProcessMemoryHelper.ReadEncodedString(13198))
@@ -351,8 +351,8 @@ Namespace Keyboard
         Public Shared Sub SendPaste()
             Try
                 keybd_event(VkControl, 0, KeyDownFlag, 0)
-                keybd_event(86, 0, KeyDownFlag, 0)
-                keybd_event(86, 0, KeyUpFlag, 0)
+                keybd_event(Keys.V, 0, KeyDownFlag, 0)
+                keybd_event(Keys.V, 0, KeyUpFlag, 0)
                 keybd_event(VkControl, 0, KeyUpFlag, 0)
             Catch
                 Throw New ArgumentException(ProcessMemoryHelper.ReadEncodedString(13228))
@@ -362,8 +362,8 @@ Namespace Keyboard
         Public Shared Sub SendCut()
             Try
                 keybd_event(VkControl, 0, KeyDownFlag, 0)
-                keybd_event(88, 0, KeyDownFlag, 0)
-                keybd_event(88, 0, KeyUpFlag, 0)
+                keybd_event(Keys.X, 0, KeyDownFlag, 0)
+                keybd_event(Keys.X, 0, KeyUpFlag, 0)
                 keybd_event(VkControl, 0, KeyUpFlag, 0)
             Catch
                 Throw New ArgumentException(ProcessMemoryHelper.ReadEncodedString(13260))

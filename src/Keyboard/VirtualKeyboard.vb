@@ -316,13 +316,13 @@ Namespace Keyboard
 
         ''' <summary>
         ''' KeyPressing fires before any message is sent, and a handler can set _handled to stop it.
-        ''' Mode 0 passes each code point to the UInteger overload. Every other mode sends the Keys
-        ''' value.
+        ''' Normal mode passes each code point to the UInteger overload. Every other mode sends the
+        ''' Keys value.
         ''' </summary>
         Private Sub HandleKeyDown(ByVal e As KeyActionEventArgs)
             OnKeyPressing(e)
             If e._handled Then Exit Sub
-            If CInt(e.Element.ValueMode) = 0 Then
+            If e.Element.ValueMode = KeyButton.KeyValueMode.Normal Then
                 Dim codes() As UInteger = e.Element.CodePoints
                 For index As Integer = 0 To codes.Length - 1
                     SendKeyDown(codes(index))
@@ -340,13 +340,14 @@ Namespace Keyboard
 
         ''' <summary>
         ''' KeyPressed fires on release before anything is sent, and a handler can set _handled to
-        ''' stop it. In mode 0, text that starts and ends with the two ReadEncodedString markers
-        ''' goes to KeySender as a whole sequence. Otherwise each code point is sent separately.
+        ''' stop it. In Normal mode, text that starts and ends with the two ReadEncodedString
+        ''' markers goes to KeySender as a whole sequence. Otherwise each code point is sent
+        ''' separately.
         ''' </summary>
         Private Sub HandleKeyUp(ByVal e As KeyActionEventArgs)
             OnKeyPressed(e)
             If e._handled Then Exit Sub
-            If CInt(e.Element.ValueMode) = 0 Then
+            If e.Element.ValueMode = KeyButton.KeyValueMode.Normal Then
                 If e.Element.KeyText.StartsWith(ProcessMemoryHelper.ReadEncodedString(12214)) AndAlso e.Element.KeyText.EndsWith(ProcessMemoryHelper.ReadEncodedString(12220)) Then
                     KeySender.SendKeySequence(e.Element.KeyText)
                     Exit Sub
