@@ -1,5 +1,4 @@
 Imports System.ComponentModel
-Imports System.IO
 
 Namespace DesignerSupport
 	''' <summary>
@@ -136,7 +135,7 @@ Namespace DesignerSupport
 				' for as long as the bitmap lives. Bad base64 or bad image data returns Nothing
 				' instead of throwing.
 				Dim ms As New System.IO.MemoryStream(Convert.FromBase64String(s))
-				ret = New Bitmap(CType(ms, Stream))
+				ret = New Bitmap(ms)
 			Catch
 			End Try
 			Return ret
@@ -205,8 +204,7 @@ Namespace DesignerSupport
 			' Lists are cached by name, so the same name always returns the same instance from
 			' this loader.
 			If my_ImageListCollection.Contains(imageListName) Then
-				Dim cachedList As ImageList = CType(my_ImageListCollection(imageListName), ImageList)
-				Return cachedList
+				Return CType(my_ImageListCollection(imageListName), ImageList)
 			End If
 			If my_ServiceProvider IsNot Nothing Then
 				' try use ImageCollectionEditor.GetImages(string)
@@ -358,7 +356,7 @@ Namespace DesignerSupport
 			Try
 				' The stream stays open for the bitmap's lifetime. Any failure returns Nothing.
 				Dim ms As New System.IO.MemoryStream(Convert.FromBase64String(s))
-				ret = New Bitmap(CType(ms, Stream))
+				ret = New Bitmap(ms)
 			Catch
 			End Try
 			Return ret
@@ -419,8 +417,7 @@ Namespace DesignerSupport
 			End If
 			' Lists are cached by name, so a repeated name returns the same instance.
 			If my_ImageListCollection.Contains(imageListName) Then
-				Dim cachedList As ImageList = CType(my_ImageListCollection(imageListName), ImageList)
-				Return cachedList
+				Return CType(my_ImageListCollection(imageListName), ImageList)
 			End If
 			If my_ServiceProvider IsNot Nothing Then
 				' try use ImageCollectionEditor.GetImages(string)

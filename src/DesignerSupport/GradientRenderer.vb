@@ -64,9 +64,7 @@ Namespace DesignerSupport
 
 		' Returns the assembly version of the current assembly.
 		Private Shared Function GetVersion() As String
-			Dim assem As [Assembly] = [Assembly].GetExecutingAssembly()
-			Dim assemblyName As AssemblyName = assem.GetName()
-			Return assemblyName.Version.ToString()
+			Return [Assembly].GetExecutingAssembly().GetName().Version.ToString()
 		End Function
 
 		''' <summary>
@@ -83,7 +81,7 @@ Namespace DesignerSupport
 		Public Sub DisposeBrushes()
 			If Not (Hash Is Nothing) Then
 				For Each sb As SolidBrush In Hash.Values
-					CType(sb, System.Drawing.Brush).Dispose()
+					sb.Dispose()
 				Next
 				Hash.Clear()
 			End If

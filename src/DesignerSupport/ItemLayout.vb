@@ -84,9 +84,8 @@ Namespace DesignerSupport
 
         Protected Sub DrawItem(ByVal g As Graphics, ByVal rec As Rectangle, ByVal item As ToolbarItem, ByVal draw As Boolean)
             If item.BackColor <> Color.Transparent Then
-                Dim rect As Rectangle = rec
                 Using brush As New SolidBrush(item.BackColor)
-                    g.FillRectangle(brush, rect)
+                    g.FillRectangle(brush, rec)
                 End Using
             End If
             If DrawFace IsNot Nothing Then DrawFace(g, rec, item)

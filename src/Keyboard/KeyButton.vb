@@ -43,8 +43,7 @@ Namespace Keyboard
         Set(ByVal Value As String)
             ' An equal value causes no refresh. On Windows CE the text changes but no refresh is
             ' raised.
-            If m_strText = Value Then
-            Else
+            If m_strText <> Value Then
                 m_strText = Value
                 If Environment.OSVersion.Platform <> PlatformID.WinCE Then
                     NotifyRefresh()
@@ -78,9 +77,7 @@ Namespace Keyboard
             Return m_bIsPressed
         End Get
         Set(ByVal Value As Boolean)
-            If m_bIsPressed <> Value Then
-                m_bIsPressed = Value
-            End If
+            m_bIsPressed = Value
         End Set
     End Property
 
@@ -520,10 +517,7 @@ Namespace Keyboard
         End Select
         ' UnicodeCommand keys send one value, the Keys enum including any modifier bits. Keys.A
         ' gives 65, and Keys.A Or Keys.Shift gives 65 + &H10000.
-        Dim val As UInteger = CType(Keys, UInteger)
-        Dim one_val(0) As UInteger
-        one_val(0) = val
-        Return one_val
+        Return New UInteger() {CType(Keys, UInteger)}
 
     End Function
 
@@ -640,8 +634,7 @@ Friend Class ValueDeserializer
                 strStyle = strStyle.Substring(nTokIndex + 1)
                 arStyles = strStyle.Split(","c)
                 For Each str As String In arStyles
-                    Dim val As [Enum] = ParseEnum(GetType(FontStyle), str)
-                    oFontStyle = CType(oFontStyle Or CType(val, FontStyle), FontStyle)
+                    oFontStyle = oFontStyle Or CType(ParseEnum(GetType(FontStyle), str), FontStyle)
                 Next str
 
             End If

@@ -165,12 +165,10 @@ Public Class KeyPad : Implements IDisposable
     ''' </summary>
     Public Property Width() As Integer
         Get
-            Dim w As Integer
             ' The pad stores an unscaled width and reports it scaled, truncated: 240 at a scale of
             ' 1.25 reads as 300. A value that is set is therefore read back unchanged only at
             ' scale 1.
-            w = CInt(Fix(Me._width * KeyButton._scaleFactor.Width))
-            Return w
+            Return CInt(Fix(Me._width * KeyButton._scaleFactor.Width))
         End Get
         Set(ByVal Value As Integer)
 
@@ -195,9 +193,7 @@ Public Class KeyPad : Implements IDisposable
     ''' </summary>
     Public Property Height() As Integer
         Get
-            Dim h As Integer
-            h = CInt(Fix(Me._height * KeyButton._scaleFactor.Height))
-            Return h
+            Return CInt(Fix(Me._height * KeyButton._scaleFactor.Height))
         End Get
         Set(ByVal Value As Integer)
 

@@ -209,8 +209,7 @@ Namespace Keyboard
 			Dim fields As System.Reflection.FieldInfo() = flagsEnumType.GetFields(System.Reflection.BindingFlags.Public Or System.Reflection.BindingFlags.Static)
 			_keyFlagValues = New UInteger(fields.Length - 1) {}
 			For i As Integer = 0 To fields.Length - 1
-				Dim index As Integer = Convert.ToInt32(fields(i).GetValue(Nothing))
-				_keyFlagValues(i) = CUInt(index)
+				_keyFlagValues(i) = Convert.ToUInt32(fields(i).GetValue(Nothing))
 			Next
 		End Sub
 	End Class

@@ -310,8 +310,7 @@ Namespace Keyboard
         ''' </summary>
         Private Sub HandleKeyDown(ByVal button As KeyButton)
             If button Is Nothing Then Exit Sub
-            Dim associatedArgs As New KeyActionEventArgs(button)
-            HandleKeyDown(associatedArgs)
+            HandleKeyDown(New KeyActionEventArgs(button))
         End Sub
 
         ''' <summary>
@@ -334,8 +333,7 @@ Namespace Keyboard
 
         Private Sub HandleKeyUp(ByVal button As KeyButton)
             If button Is Nothing Then Exit Sub
-            Dim associatedArgs As New KeyActionEventArgs(button)
-            HandleKeyUp(associatedArgs)
+            HandleKeyUp(New KeyActionEventArgs(button))
         End Sub
 
         ''' <summary>
