@@ -74,14 +74,11 @@ Namespace App.Imaging
 
         Private Shared Function EvaluateExpression(ByVal expression As String) As Integer
             If String.IsNullOrEmpty(expression) Then Return 0
-            Dim text As String = expression
             Dim result As Integer
-            Dim separators() As Char = New Char(1) {}
-            separators(0) = Microsoft.VisualBasic.ChrW(32)
-            separators(1) = Microsoft.VisualBasic.ChrW(9)
+            Dim separators() As Char = {" "c, ControlChars.Tab}
             ' The stack is filled in token order, so the last token is popped first and the
             ' template is read as postfix, where "3 4 -" gives -1.
-            Dim tokens As New Stack(Of String)(text.Split(separators))
+            Dim tokens As New Stack(Of String)(expression.Split(separators))
             If tokens.Count = 0 Then Return 0
             result = EvaluateTokens(tokens)
             ' Runs of spaces or tabs leave empty tokens, and these are skipped rather than counted
@@ -101,23 +98,15 @@ Namespace App.Imaging
             If tokens.Count = 0 Then Throw New InvalidExpressionException
             Dim result As Integer
             Dim token As String = tokens.Pop
-            If IsNumeric(token) Then
-                Dim number As Integer
-                Try
-                    number = Integer.Parse(token)
-                Catch
-                    ' Text that IsNumeric accepts but Integer.Parse rejects is matched as an
-                    ' operator, and fails there unless it names one.
-                    GoTo NotANumber
-                End Try
-                Return number
-            End If
-NotANumber:
+            Dim number As Integer
+            ' Text that IsNumeric accepts but Integer.TryParse rejects is matched as an operator,
+            ' and fails there unless it names one.
+            If IsNumeric(token) AndAlso Integer.TryParse(token, number) Then Return number
             result = 0
             ' The right operand is popped before the left because of the postfix order.
             Dim right As Integer = EvaluateTokens(tokens)
-            Dim left As Integer, operatorToken As String = token
-            Select Case operatorToken
+            Dim left As Integer
+            Select Case token
                 ' These two operators are unary and consume only one operand.
                 Case ProcessMemoryHelper.ReadEncodedString(5436)
                     result = Not right
