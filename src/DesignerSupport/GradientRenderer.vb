@@ -8,7 +8,7 @@ Namespace DesignerSupport
 	''' </summary>
 	Friend NotInheritable Class GradientRenderer
 
-		Private Shared Hash As New Hashtable()
+		Private Shared BrushCache As New Hashtable()
 
 		Public Shared Function DrawGradient(ByVal g As Graphics, _
 			ByVal rc As Rectangle, ByVal gr As GradientSettings) As Boolean
@@ -21,7 +21,7 @@ Namespace DesignerSupport
 
 			' One rectangle, from vertex 0 at the top-left corner to vertex 1 at the bottom-right
 			' corner.
-			Dim mesh() As GradientNative.GradientTriangle = {New GradientNative.GradientTriangle(0, 1)}
+			Dim mesh() As GradientNative.GradientRect = {New GradientNative.GradientRect(0, 1)}
 
 			Dim hdc As IntPtr = g.GetHdc
 			Dim succeed As Boolean = False
@@ -72,18 +72,18 @@ Namespace DesignerSupport
 		''' which empties the cache so the next use creates the brush again.
 		''' </summary>
 		Private Shared Function Brush(ByVal sColor As Color) As System.Drawing.Brush
-			If Hash(sColor) Is Nothing Then
-				Hash(sColor) = New SolidBrush(sColor)
+			If BrushCache(sColor) Is Nothing Then
+				BrushCache(sColor) = New SolidBrush(sColor)
 			End If
-			Return TryCast(Hash(sColor), SolidBrush)
+			Return TryCast(BrushCache(sColor), SolidBrush)
 		End Function
 
 		Public Sub DisposeBrushes()
-			If Not (Hash Is Nothing) Then
-				For Each sb As SolidBrush In Hash.Values
+			If Not (BrushCache Is Nothing) Then
+				For Each sb As SolidBrush In BrushCache.Values
 					sb.Dispose()
 				Next
-				Hash.Clear()
+				BrushCache.Clear()
 			End If
 		End Sub
 
@@ -193,7 +193,7 @@ Namespace DesignerSupport
 			ByVal hdc As IntPtr, _
 			ByVal pVertex() As TriVertex, _
 			ByVal dwNumVertex As UInt32, _
-			ByVal pMesh() As GradientTriangle, _
+			ByVal pMesh() As GradientRect, _
 			ByVal dwNumMesh As UInt32, _
 			ByVal dwMode As UInt32) As Boolean
 
@@ -221,16 +221,16 @@ Namespace DesignerSupport
 		End Structure
 
 		''' <summary>
-		''' Used as a GRADIENT_RECT, so the two fields are indexes into the vertex array, not
+		''' The native GRADIENT_RECT: the two fields are indexes into the vertex array, not
 		''' coordinates.
 		''' </summary>
-		Public Structure GradientTriangle
-			Public Vertex1 As UInt32
-			Public Vertex2 As UInt32
+		Public Structure GradientRect
+			Public UpperLeft As UInt32
+			Public LowerRight As UInt32
 
 			Public Sub New(ByVal upperLeft As UInt32, ByVal lowerRight As UInt32)
-				Me.Vertex1 = upperLeft
-				Me.Vertex2 = lowerRight
+				Me.UpperLeft = upperLeft
+				Me.LowerRight = lowerRight
 			End Sub
 		End Structure
 	End Class

@@ -7,7 +7,7 @@ Namespace Keyboard
 	''' </summary>
 	Friend NotInheritable Class KeyGradientRenderer
 
-		Private Shared Hash As New Hashtable()
+		Private Shared BrushCache As New Hashtable()
 
 		Public Shared Function DrawKeyGradient(ByVal g As Graphics, _
 			ByVal rc As Rectangle, ByVal gr As KeyColorScheme) As Boolean
@@ -19,7 +19,7 @@ Namespace Keyboard
 				gr.GetSecondaryColor().G, gr.GetSecondaryColor().B, gr.GetSecondaryColor().A)
 
 			' Vertex 0 is the top-left and vertex 1 the bottom-right corner of the one rectangle.
-			Dim mesh() As KeyGradientNative.KeyGradientTriangle = {New KeyGradientNative.KeyGradientTriangle(0, 1)}
+			Dim mesh() As KeyGradientNative.KeyGradientRect = {New KeyGradientNative.KeyGradientRect(0, 1)}
 
 			Dim hdc As IntPtr = g.GetHdc()
 			Dim succeed As Boolean = False
@@ -71,19 +71,19 @@ Namespace Keyboard
 		''' </summary>
 		Private Shared Function Brush(ByVal sColor As Color) As System.Drawing.Brush
 
-			If Hash(sColor) Is Nothing Then
-				Hash(sColor) = New SolidBrush(sColor)
+			If BrushCache(sColor) Is Nothing Then
+				BrushCache(sColor) = New SolidBrush(sColor)
 			End If
-			Return TryCast(Hash(sColor), SolidBrush)
+			Return TryCast(BrushCache(sColor), SolidBrush)
 		End Function
 
 		Public Sub DisposeKeyBrushes()
-			If Hash IsNot Nothing Then
-				For Each sb As SolidBrush In Hash.Values
+			If BrushCache IsNot Nothing Then
+				For Each sb As SolidBrush In BrushCache.Values
 
 					sb.Dispose()
 				Next
-				Hash.Clear()
+				BrushCache.Clear()
 			End If
 		End Sub
 
@@ -193,7 +193,7 @@ Namespace Keyboard
 			ByVal hdc As IntPtr, _
 			ByVal pVertex() As KeyTriVertex, _
 			ByVal dwNumVertex As UInt32, _
-			ByVal pMesh() As KeyGradientTriangle, _
+			ByVal pMesh() As KeyGradientRect, _
 			ByVal dwNumMesh As UInt32, _
 			ByVal dwMode As UInt32) As Boolean
 
@@ -220,15 +220,15 @@ Namespace Keyboard
 		End Structure
 
 		''' <summary>
-		''' Serves as a GRADIENT_RECT, so the fields are vertex indexes.
+		''' The native GRADIENT_RECT: the fields are vertex indexes.
 		''' </summary>
-		Public Structure KeyGradientTriangle
-			Public Vertex1 As UInt32
-			Public Vertex2 As UInt32
+		Public Structure KeyGradientRect
+			Public UpperLeft As UInt32
+			Public LowerRight As UInt32
 
 			Public Sub New(ByVal upperLeft As UInt32, ByVal lowerRight As UInt32)
-				Me.Vertex1 = upperLeft
-				Me.Vertex2 = lowerRight
+				Me.UpperLeft = upperLeft
+				Me.LowerRight = lowerRight
 			End Sub
 		End Structure
 	End Class
