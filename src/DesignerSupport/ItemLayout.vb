@@ -234,8 +234,8 @@ Namespace DesignerSupport
             Dim brush As New SolidBrush(item.TextColor)
             ' A literal backslash followed by n becomes a line break inside a piece. Every other
             ' backslash starts a new drawn line.
-            Dim texe As String = item.Text.Replace("\n", vbCrLf)
-            Dim strs() As String = texe.Split("\"c)
+            Dim text As String = item.Text.Replace("\n", vbCrLf)
+            Dim strs() As String = text.Split("\"c)
             Dim sze As SizeF = New SizeF(0, 0), finalwidth As Single = 0, finalheight As Single = 0
             Dim i As Integer
             For i = 0 To strs.Length - 1

@@ -30,7 +30,7 @@ Partial Public Class MainForm
 
     End Function
     <DllImport("coredll.dll", SetLastError:=True)> _
-    Private Shared Function AllKeys(ByVal handle As Boolean) As Boolean
+    Private Shared Function AllKeys(ByVal enable As Boolean) As Boolean
 
 
     End Function
